@@ -157,7 +157,7 @@ Public Class frmEditSerialSettings
     Private Function SaveFormData() As Boolean
         Try
             ' Any save marks the scale type Custom, even if the values equal the standard ones.
-            setAppSetting("ScaleType", System.Enum.GetName(GetType(Scale.ScaleTypes), Scale.ScaleTypes.Custom))
+            setAppSetting("ScaleType", System.Enum.GetName(GetType(Scale.ScaleTypes), Global.GarvoMex.Scale.ScaleTypes.Custom))
             setAppSetting("BaudRate", cbBaudRate.SelectedItem)
             setAppSetting("DataBits", cbDataBits.SelectedItem)
             setAppSetting("Parity", cbParity.SelectedItem)

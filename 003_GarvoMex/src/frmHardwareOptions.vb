@@ -69,7 +69,7 @@ Public Class frmHardwareOptions
                 ' SelectedIndexChanged, which fills the serial line labels.
                 selectedScaleStandard = System.Enum.Parse(GetType(Scale.ScaleTypes), (getAppSetting("ScaleType")))
             Catch ex As Exception
-                selectedScaleStandard = Scale.ScaleTypes.Custom
+                selectedScaleStandard = Global.GarvoMex.Scale.ScaleTypes.Custom
             End Try
             cbScaleStandard.SelectedItem = System.Enum.GetName(GetType(Scale.ScaleTypes), selectedScaleStandard)
 

@@ -575,7 +575,7 @@ Namespace AbilityScaleQBPOSAddon
 
                                         LogTruckScaleLineItem(CType(posEntity, IPOSDataReader).GetFieldValue(Of Long)("DocSID"), CType(posEntity, IPOSDataReader).GetFieldValue(Of Integer)("InvcNum"), Now.ToString, itemName, lineScaleFields.TruckID, lineScaleFields.WeightIn, lineScaleFields.TimeIn, TruckWeight, lineScaleFields.TimeOut)
                                         csri.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, True, True))
-                                        csri.SelectedItem.SetFieldValue(Of Double)("Qty", CType(lineScaleFields(itemUoM), Double))
+                                        csri.SelectedItem.SetFieldValue(Of Double)("Qty", CType(lineScaleFields.ConvertedQty(itemUoM), Double))
                                         ' The comment block is stripped only after the line's
                                         ' Desc2 and Qty have been updated.
                                         CType(posEntity, IPOSData).SetFieldString("Comments", TruckTareComments)

@@ -36,7 +36,7 @@ Public Class AbilityScaleSideSettingsButton
 
             Try
                 'Load my POS company system, read config 
-                If ValidateAppConfig(configDirPath, "IntegratedScale.config") Then
+                If ValidateAppConfig(configDirPath, configFilepath) Then
                     'prepare for license check 
                     IntegratedScaleLicenseIsValid = True 'Not performing License check for now
                     ' On first run the setup interview is opened from a 2.5 second timer rather
