@@ -167,14 +167,10 @@ Namespace AbilityScaleQBPOSAddon
                 ' scanned.
                 If result Is Nothing OrElse result.itemUPC = String.Empty Then
                     sels.AddItem(e.Barcode)
-                ElseIf getAppSetting("LookupMatchingUPC") Then
-                    ' With LookupMatchingUPC, the raw barcode is added only when an item has that
-                    ' UPC. No quantity update is queued, and nothing is added when no item
-                    ' matches.
-                    If FindItemByUPC(_service, e.Barcode) > 0 Then
-                        sels.AddItem(e.Barcode)
-                    End If
-                    Exit Sub
+                ElseIf getAppSetting("LookupMatchingUPC") AndAlso FindItemByUPC(_service, e.Barcode) > 0 Then
+                    ' With LookupMatchingUPC, a barcode that is an item's UPC is added as scanned,
+                    ' with no quantity update queued.
+                    sels.AddItem(e.Barcode)
                 Else
                     ' The scan is queued before the item is added, so the Take(1) above is already
                     ' listening when the add changes the receipt. If this moved after AddItem, a
