@@ -1411,8 +1411,9 @@ Module APP_Common
 
 
             ' CLng drops leading zeros, so 01234 is stored as 1234. Lookups that compare against
-            ' the item number depend on this.
-            If ScannedItem IsNot Nothing AndAlso IsNumeric(ScannedItem.itemUPC) Then
+            ' the item number depend on this. An all-zero code stays as it is: "00000" is the
+            ' misc item's code that the scan handlers test for.
+            If ScannedItem IsNot Nothing AndAlso IsNumeric(ScannedItem.itemUPC) AndAlso CLng(ScannedItem.itemUPC) <> 0 Then
 
                 ScannedItem.itemUPC = CLng(ScannedItem.itemUPC)
 
