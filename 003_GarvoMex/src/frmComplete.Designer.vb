@@ -54,7 +54,7 @@ Partial Class frmComplete
         Me.Label2.Size = New System.Drawing.Size(405, 120)
         Me.Label2.TabIndex = 1
         Me.Label2.Text = "You have answered every question of the interview." & vbCrLf & vbCrLf & _
-    "Press 'Save & Exit' to store your settings. You can come back to this interview at any time " & _
+    "Press 'Save and Exit' to store your settings. You can come back to this interview at any time " & _
     "with the 'Ability Scale Settings' button."
         '
         'frmComplete

@@ -7,7 +7,7 @@ Public Class frmProgress
             Application.DoEvents()
         End While
 
-        Me.Dispose()
+        Me.Close()
 
     End Sub
 
