@@ -10,7 +10,7 @@ sh stubs/ScaleDevice/mono-serial-config.sh "$MONO_CONFIG" || exit 1
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 out=$(mktemp)
 x=""; [ -z "${DISPLAY:-}" ] && x="xvfb-run -a"
-$x mono "$runner" tests/bin/Debug/net48/GarvoMex.Tests.dll -noshadow -parallel none 2>&1 | tee "$out"
+$x mono "$runner" tests/bin/Debug/net48/GarvoMex.Tests.dll -noshadow -noappdomain -parallel none 2>&1 | tee "$out"
 rc=${PIPESTATUS[0]}
 total=$(grep -oP 'Total: \K\d+' "$out" | tail -1); failed=$(grep -oP 'Failed: \K\d+' "$out" | tail -1)
 errors=$(grep -oP 'Errors: \K\d+' "$out" | tail -1); skipped=$(grep -oP 'Skipped: \K\d+' "$out" | tail -1)

@@ -1641,10 +1641,10 @@ Module APP_Common
                 Try
                     ' The tax rate is the line tax divided by the line price. A zero price gives
                     ' Infinity or NaN, which fails the Decimal conversion and falls back to the
-                    ' document tax percent.
+                    ' document tax percent, as a fraction like the line's rate.
                     TaxPercentage = CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)("Tax") / CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)("InvcItemPrc")
                 Catch ex As Exception
-                    TaxPercentage = CType(data.Item2, Host.IPOSDataReader).GetFieldValue(Of Double)("DocTaxPrc")
+                    TaxPercentage = CType(data.Item2, Host.IPOSDataReader).GetFieldValue(Of Double)("DocTaxPrc") / 100
                 End Try
 
                 ' The document discount percent becomes a multiplier. Example: DiscPrc 10 gives

@@ -121,6 +121,8 @@ Public MustInherit Class PosFields
             Return value
         End Get
         Set(value As Object)
+            ' Text keeps its line breaks as bare line feeds, as XML-backed documents keep them.
+            If TypeOf value Is String Then value = CStr(value).Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
             _fields(name) = value
         End Set
     End Property
