@@ -41,4 +41,26 @@ Public Class DocumentQuantityTests
         Assert.Equal(description & " *W", line.GetFieldString("Desc2"))
     End Sub
 
+    ''' <summary>
+    ''' A lot label that carries a weight, on a voucher: the voucher's own setting says so, the weight
+    ''' is received and the cost is not enforced to the label's (absent) price.
+    ''' </summary>
+    <Fact>
+    Public Sub WeightLotLabelOnAVoucherReceivesTheWeight()
+        Apply("VoucherTagsContainWeight=True")
+        Dim host As New PosService(New PosStore(Path.Combine(Path.GetDirectoryName(GetType(PosStore).Assembly.Location), "PosHostData.xml"))) With
+            {.ShowMessageBoxes = False}
+        Dim voucher As New PosDocument(host, POSSchemaType.Voucher)
+        voucher.AddItem("1001")
+        Dim data = Tuple.Create(Of ScannedItemInfo, IPOSEntity)(
+            New ScannedItemInfo With {.scanType = Layout.Custom_Weight_Date_LotNumber, .itemUPC = "1001", .unitWeight = 1.5, .LotNumber = "471"}, voucher)
+
+        APP_Common.UpdateDocumentQuantities(APP_Common.QBPOSDocumentType.Voucher, data, host, "ItmRcvd", "ExtCost", "VouItmCost", "QBPrc1")
+
+        Dim line = voucher.SelectedItem
+        Assert.Equal(1.5, line.GetFieldValue(Of Double)("ItmRcvd"), 6)
+        Assert.Equal(1.5 * 3.1, line.GetFieldValue(Of Double)("ExtCost"), 6)
+        Assert.Equal("471", line.GetFieldString("SerialNum"))
+    End Sub
+
 End Class

@@ -1619,16 +1619,19 @@ Module APP_Common
             Dim CalcIsReverse As String
             Dim EnforcePriceField As String
             Dim WeightTagsIncludeTax As String
+            Dim TagsContainWeightField As String
 
             ' Each document type reads its own set of settings.
             If DocumentType = QBPOSDocumentType.SalesReceipt Then
                 CalcIsReverse = "UseReverseQtyCalc"
                 EnforcePriceField = "UsePriceEnforcement"
                 WeightTagsIncludeTax = "TagsIncludeTax"
+                TagsContainWeightField = "TagsContainWeight"
             Else
                 CalcIsReverse = "VoucherUseReverseQtyCalc"
                 EnforcePriceField = "VoucherUsePriceEnforcement"
                 WeightTagsIncludeTax = "VoucherTagsIncludeTax"
+                TagsContainWeightField = "VoucherTagsContainWeight"
             End If
 
             'The bulk item of the list has been scanned for us to weigh, so adjust data to represent the given weight
@@ -1748,14 +1751,14 @@ Module APP_Common
                         End If
                     ElseIf data.Item1.scanType = ScannedItemInfo.scanInputTypes.Custom_Weight_Date_LotNumber Then
 
-                        If getAppSetting("TagsContainWeight") = "True" Then
+                        If getAppSetting(TagsContainWeightField) = "True" Then
                             ItemView.SelectedItem.SetFieldValue(Of Double)(QtyFieldName, data.Item1.unitWeight)
                             ItemView.SelectedItem.SetFieldValue(Of Double)("Size", data.Item1.unitWeight)
-                        ElseIf getAppSetting("TagsContainWeight") = "False" Then
+                        ElseIf getAppSetting(TagsContainWeightField) = "False" Then
 
                             Dim QuantityInThings As Decimal = 0
 
-                            QuantityInThings = CalculateOrginalQty(DocumentType, CDec(data.Item1.totalPrice), CDec(CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)("QBPrc1")), TaxPercentage)
+                            QuantityInThings = CalculateOrginalQty(DocumentType, CDec(data.Item1.totalPrice), CDec(CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)(FieldUsedToCalcQty)), TaxPercentage)
                             If getAppSetting(CalcIsReverse) = True Then
                                 ItemView.SelectedItem.SetFieldValue(Of Decimal)(QtyFieldName, QuantityInThings)
                             End If
@@ -1763,12 +1766,13 @@ Module APP_Common
                             ' off and the line quantity is left unchanged.
                             ItemView.SelectedItem.SetFieldValue(Of Decimal)("Size", QuantityInThings)
 
-                        ElseIf getAppSetting("TagsContainWeight") = "None" Then
+                        ElseIf getAppSetting(TagsContainWeightField) = "None" Then
 
                         End If
 
 
-                        If getAppSetting(EnforcePriceField) = True Then
+                        ' Only a label that carries a price enforces it.
+                        If getAppSetting(EnforcePriceField) = True AndAlso getAppSetting(TagsContainWeightField) = "False" Then
                             If getAppSetting(WeightTagsIncludeTax) = True Then
                                 If CDbl(FormatCurrency(data.Item1.totalPrice / CDbl(1 + TaxPercentage) * multiplier, -1)) <> CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)(ExtAmountFieldName) Then
                                     'element has price enforcement, so Price is supPl

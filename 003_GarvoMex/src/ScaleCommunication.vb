@@ -232,6 +232,8 @@ Public Class ScaleCommunication
             ' Logged once until it changes, like the errors in ReadScale.
             If "Reply not recognized: " & message <> _lastError Then WriteLog("ScaleCommunication.TakeMessage(): reply not recognized: " & message, POSLoggerSeverity.Warning)
             _lastError = "Reply not recognized: " & message
+            ' No reading: the callers wait for the next one rather than take the last.
+            Weight = String.Empty
             Return False
         End If
 

@@ -25,9 +25,12 @@ Public Module WinAPI_Declares
         Public rcNormalPosition As RECT
     End Structure
 
-    ''' <summary>The handle of the active form of this process, or zero when none is active.</summary>
+    ''' <summary>
+    ''' The handle of the active form of this process; with none active (no window manager marks
+    ''' one, as under Xvfb) the first visible top-level form, the POS window; zero when none shows.
+    ''' </summary>
     Public Function GetForegroundWindow() As IntPtr
-        Dim active As Form = Form.ActiveForm
+        Dim active As Form = If(Form.ActiveForm, Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.TopLevel))
         If active Is Nothing Then Return IntPtr.Zero
         Return active.Handle
     End Function

@@ -24,6 +24,10 @@ Public Class frmWeightPrompt
         UserResponse = String.Empty
     End Sub
 
+    Private Sub frmWeightPrompt_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Display.CenterByHWND(POShandle, Me, False, 0)
+    End Sub
+
     Private Sub frmWeightPrompt_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         WeightPromptHandle = Me.Handle
         txtResponse.Focus()

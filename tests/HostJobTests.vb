@@ -1,0 +1,247 @@
+Imports System.Data.SQLite
+
+''' <summary>
+''' Jobs 4 to 12 through the host stand-in as it composes the add-on: its screens, scans and buttons,
+''' with the licence flags set in each test. Each test starts the host on a fresh settings folder
+''' that already holds the settings it names, as the setup interview leaves them (the truck buttons
+''' read AllowScrapFunctions when they are composed). Expected values are worked out from the code;
+''' the host keeps line breaks in text fields as bare line feeds.
+''' </summary>
+Public Class HostJobTests
+    Implements IDisposable
+
+    Private Host As PosHost.PosHostForm
+
+    ''' <summary>Select Truck: the chosen truck's tare and the weight read go into the receipt comments, then the customer's bulk item is added.</summary>
+    <Fact>
+    Public Sub SelectTruckWritesTheTruckBlockAndAddsTheBulkItem()
+        Start("AllowScrapFunctions=True;TruckScaleMode=Mixed;EnableScale=False")
+        StoreTruck("TK4", 820001, 14000)
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
+        Host.ChooseCustomer("C100")
+
+        Dim before As String = Stamp()
+        WhileShown(Of frmStoredTares)(Sub(tares)
+                                          tares.DataGridView1.Rows.Cast(Of DataGridViewRow)().Single(Function(x) CStr(x.Cells("LicensePlate").Value) = "TK4").Selected = True
+                                          tares.cmdSetReceivingMode.PerformClick()
+                                      End Sub,
+                                      Sub() WhileEachShown(Answer("52000"), Sub() Assert.True(Host.PressButton("Select Truck"))))
+
+        AssertStamped(Function(t) String.Join(vbLf, "/*", "Truck ID: TK4", "Time In: " & t, "Truck Weight: 14000", "Weight In: 52000", "*/"),
+                      Host.Document.GetFieldString("Comments"), before)
+        Assert.Equal({2001L}, Host.Document.Lines.Select(Function(x) x.GetFieldValue(Of Long)("ItemNum")))
+    End Sub
+
+    ''' <summary>Weigh In Truck on a line with no truck: asks for one, writes the weight in; no net weight yet.</summary>
+    <Fact>
+    Public Sub WeighInTruckNamesTheTruckAndWritesTheWeightIn()
+        Start("AllowScrapFunctions=True;EnableScale=False")
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
+        Host.Scan("2001", False)
+
+        Dim before As String = Stamp()
+        WhileEachShown(Answer("52000", "TK5"), Sub() Assert.True(Host.PressButton("Weigh In Truck")))
+
+        AssertStamped(Function(t) String.Join(vbLf, "Truck ID: TK5", "Time In: " & t, "Weight In: 52000", "Time Out: ", "Weight Out: ", "Net Weight: 0 lbs. / 0 tons", " *W"),
+                      Line.GetFieldString("Desc2"), before)
+        Assert.Equal(0D, Line.GetFieldValue(Of Decimal)("Qty"))
+    End Sub
+
+    ''' <summary>Weigh Out Truck on a weighed-in line: the weight out, and the net weight in the item's tons as the quantity.</summary>
+    <Fact>
+    Public Sub WeighOutTruckSetsTheNetWeightInTons()
+        Start("AllowScrapFunctions=True;EnableScale=False")
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
+        Host.Scan("2001", False)
+        Line.SetFieldString("Desc2", String.Join(vbLf, "Truck ID: TK6", "Time In: 3/1/2024 8:00 AM", "Weight In: 52000", "Time Out: ", "Weight Out: ", "Net Weight: 0 lbs. / 0 tons", " *W"))
+
+        Dim before As String = Stamp()
+        WhileEachShown(Answer("18000"), Sub() Assert.True(Host.PressButton("Weigh Out Truck")))
+
+        AssertStamped(Function(t) String.Join(vbLf, "Truck ID: TK6", "Time In: 3/1/2024 8:00 AM", "Weight In: 52000", "Time Out: " & t,
+                                              "Weight Out: 18000", "Net Weight: 34000 lbs. / 17 tons", " *W"),
+                      Line.GetFieldString("Desc2"), before)
+        Assert.Equal(17D, Line.GetFieldValue(Of Decimal)("Qty"))
+    End Sub
+
+    ''' <summary>Receipt scan handler, a weight and unit price label: 1.50 lb at 5.25.</summary>
+    <Fact>
+    Public Sub ReceiptScanHandlerTurnsAWeightAndPriceLabelIntoItsItemAndQuantity()
+        Start("")
+        Host.OpenReceipt()
+        Assert.Contains("AbilityScaleReceiptScanHandler returned ""001001Q0150P0525""", Said(Sub() Host.Scan("001001Q0150P0525", False)))
+        Assert.Empty(Host.Document.Lines)
+
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.Scan("001001Q0150P0525", False)
+
+        AssertLine({1001D, 1.5D, 5.25D, 7.875D}, "ItemNum", "Qty", "InvcItemPrc", "ExtPrc")
+        Assert.Equal("sold by weight *W", Line.GetFieldString("Desc2"))
+    End Sub
+
+    ''' <summary>Voucher scan handler, a weight label (by the voucher's own setting): 1.25 lb received at the item's cost.</summary>
+    <Fact>
+    Public Sub VoucherScanHandlerTurnsAWeightLabelIntoItsItemAndQuantity()
+        Start("VoucherTagsContainWeight=True")
+        Host.OpenVoucher()
+        Assert.Contains("AbilityScaleVoucherScanHandler returned ""201001001255""", Said(Sub() Host.Scan("201001001255", False)))
+        Assert.Empty(Host.Document.Lines)
+
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.Scan("201001001255", False)
+
+        AssertLine({1001D, 1.25D, 3.1D, 3.875D}, "ItemNum", "ItmRcvd", "VouItmCost", "ExtCost")
+        Assert.Equal("sold by weight *W", Line.GetFieldString("Desc2"))
+    End Sub
+
+    ''' <summary>Receipt worker, with no scale answering on its port: the weight typed at the prompt is the by-weight item's quantity.</summary>
+    <Fact>
+    Public Sub ReceiptWorkerWeighsAByWeightItem()
+        Start("EnableScale=True;SerialPort=COM1")
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
+
+        WhileEachShown(Answer("1.25"), Sub() Host.Scan("1002", False))
+
+        AssertLine({1002D, 1.25D, 6.49D, 8.1125D}, "ItemNum", "Qty", "InvcItemPrc", "ExtPrc")
+        Assert.Equal("deli, by weight *W", Line.GetFieldString("Desc2"))
+    End Sub
+
+    ''' <summary>Voucher cache add-on: a voucher is cached as it changes, a receipt is not.</summary>
+    <Fact>
+    Public Sub VoucherCacheKeepsTheLatestVoucher()
+        Start("EnableScale=True")
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Using ComposeSystemAddons(Host)
+            Host.OpenVoucher()
+            Dim voucher As PosHost.PosDocument = Host.Document
+            Assert.Same(voucher, APP_Globals.CachedVoucherEntity)
+
+            Host.OpenReceipt()
+            Assert.Same(voucher, APP_Globals.CachedVoucherEntity)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Second assembly's receipt handler, a price, date and lot label scanned: 12.99 / 4.99 = 2.603,
+    ''' rounded to 2.6 lb (also the line's size), the label's 12.99 kept as the amount, the lot as
+    ''' the serial number.
+    ''' </summary>
+    <Fact>
+    Public Sub ZenlenixReceiptHandlerTurnsALotBarcodeIntoItsItemAndQuantity()
+        Start("")
+        Host.OpenReceipt()
+        Assert.Contains("ZenlenixScaleReceiptScanHandler returned ""020100101299120524471""", Said(Sub() Host.Scan("020100101299120524471", True)))
+        Assert.Empty(Host.Document.Lines)
+
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.Scan("020100101299120524471", True)
+
+        AssertLine({1001D, 2.6D, 2.6D, 4.99D, 12.99D}, "ItemNum", "Qty", "Size", "InvcItemPrc", "ExtPrc")
+        Assert.Equal("471", Line.GetFieldString("SerialNum"))
+    End Sub
+
+    ''' <summary>Second assembly's voucher handler, a weight, unit price and unit label scanned: 2.50 of the item's second unit (bag) at 18.00.</summary>
+    <Fact>
+    Public Sub ZenlenixVoucherHandlerTurnsAnExtendedBarcodeIntoItsItemQuantityAndUnit()
+        Start("")
+        Host.OpenVoucher()
+        Assert.Contains("ZenlenixScaleVoucherScanHandler returned ""4200000100302500018002""", Said(Sub() Host.Scan("4200000100302500018002", True)))
+        Assert.Empty(Host.Document.Lines)
+
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.Scan("4200000100302500018002", True)
+
+        AssertLine({1003D, 2.5D, 18D, 45D}, "ItemNum", "ItmRcvd", "VouItmCost", "ExtCost")
+        Assert.Equal({"bag", "loose, by weight *W"}, {Line.GetFieldString("UnitOfMeasure"), Line.GetFieldString("Desc2")})
+    End Sub
+
+    ''' <summary>
+    ''' Starts the host on a fresh settings folder (where the settings button puts it) holding these
+    ''' settings, "Name=Value;...", with the first-run interview already done.
+    ''' </summary>
+    Private Sub Start(settings As String)
+        APP_Common.configDirPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\AlroLor\GarvoMex\"
+        APP_Common.configFilepath = APP_Common.configDirPath & "IntegratedScale.config"
+        RemoveSettings()
+        APP_Config.ValidateAppConfig(APP_Common.configDirPath, APP_Common.configFilepath)
+        For Each pair As String In ("FirstRun=False;" & settings).Split({";"c}, StringSplitOptions.RemoveEmptyEntries)
+            APP_Config.setAppSetting(pair.Split("="c)(0), pair.Split("="c)(1))
+        Next
+        Host = StartHost()
+    End Sub
+
+    Private Shared Sub RemoveSettings()
+        SQLiteConnection.ClearAllPools()
+        If Directory.Exists(APP_Common.configDirPath) Then Directory.Delete(APP_Common.configDirPath, True)
+    End Sub
+
+    ''' <summary>The host goes first: its screen's workers let go of the scale only while the licence flag holds.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Host IsNot Nothing Then Host.Dispose()
+        APP_Globals.IntegratedScaleLicenseIsValid = False
+        APP_Globals.CachedReceiptEntity = Nothing
+        APP_Globals.CachedVoucherEntity = Nothing
+        RemoveSettings()
+    End Sub
+
+    ''' <summary>The document's single line.</summary>
+    Private ReadOnly Property Line As PosHost.PosLine
+        Get
+            Return Host.Document.Lines.Single()
+        End Get
+    End Property
+
+    Private Sub AssertLine(values As Decimal(), ParamArray fields As String())
+        Assert.Equal(values, fields.Select(Function(x) Line.GetFieldValue(Of Decimal)(x)))
+    End Sub
+
+    ''' <summary>Actual is expected with the time stamped before the action, or now (a minute may have turned).</summary>
+    Private Shared Sub AssertStamped(expected As Func(Of String, String), actual As String, before As String)
+        Assert.Contains(actual, {expected(before), expected(Stamp())})
+    End Sub
+
+    ''' <summary>The time as the add-on stamps a weighing.</summary>
+    Private Shared Function Stamp() As String
+        Return Now.ToShortDateString() & " " & Now.ToShortTimeString()
+    End Function
+
+    ''' <summary>Answers the weight prompt with the weight, and the truck description prompt with the truck.</summary>
+    Private Shared Function Answer(weight As String, Optional truck As String = Nothing) As Action(Of frmWeightPrompt)
+        Return Sub(prompt)
+                   prompt.txtResponse.Text = If(prompt.Text = "Enter Weight", weight, truck)
+                   prompt.btnOK.PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>Stores a truck of that customer with its tare, as the stored tares screen saves one.</summary>
+    Private Shared Sub StoreTruck(plate As String, customerListId As Long, tare As Double)
+        Using db As New SQLiteConnection("Data Source=" & APP_Config.getAppSetting("DBPath"))
+            db.Open()
+            Using add As New SQLiteCommand("INSERT INTO Trucks (Name, LicensePlate, CustomerListID, AllowAutoUpdate, DontAttachToCustomer) VALUES (@Plate, @Plate, @Customer, 1, 0)", db)
+                add.Parameters.AddWithValue("@Plate", plate)
+                add.Parameters.AddWithValue("@Customer", customerListId)
+                add.ExecuteNonQuery()
+            End Using
+            Assert.True(APP_Common.SaveTareToTruck(db.LastInsertRowId, tare, 0, False))
+        End Using
+    End Sub
+
+    ''' <summary>What the host writes to the console while action runs (its trace of each scan handler's answer).</summary>
+    Private Shared Function Said(action As Action) As String
+        Dim console As TextWriter = System.Console.Out
+        Using written As New StringWriter
+            System.Console.SetOut(written)
+            Try
+                action()
+            Finally
+                System.Console.SetOut(console)
+            End Try
+            Return written.ToString()
+        End Using
+    End Function
+
+End Class
