@@ -97,17 +97,23 @@ Public Class HostJobTests
         Assert.Equal("sold by weight *W", Line.GetFieldString("Desc2"))
     End Sub
 
-    ''' <summary>Receipt worker, with no scale answering on its port: the weight typed at the prompt is the by-weight item's quantity.</summary>
+    ''' <summary>Receipt worker, with a scale answering 1.25 on its port: the weight is the by-weight item's quantity.</summary>
     <Fact>
     Public Sub ReceiptWorkerWeighsAByWeightItem()
-        Start("EnableScale=True;SerialPort=COM1")
-        APP_Globals.IntegratedScaleLicenseIsValid = True
-        Host.OpenReceipt()
+        Using scale As New FakeScale("W", ChrW(2) & "00125" & vbCr)
+            Start("EnableScale=True;SerialPort=" & scale.Port)
+            APP_Globals.IntegratedScaleLicenseIsValid = True
+            Host.OpenReceipt()
+            Dim deadline As Date = Now.AddSeconds(3)
+            While Not ScaleCommunication.IsConnected AndAlso Now < deadline
+                Application.DoEvents()
+            End While
 
-        WhileEachShown(Answer("1.25"), Sub() Host.Scan("1002", False))
+            Host.Scan("1002", False)
 
-        AssertLine({1002D, 1.25D, 6.49D, 8.1125D}, "ItemNum", "Qty", "InvcItemPrc", "ExtPrc")
-        Assert.Equal("deli, by weight *W", Line.GetFieldString("Desc2"))
+            AssertLine({1002D, 1.25D, 6.49D, 8.1125D}, "ItemNum", "Qty", "InvcItemPrc", "ExtPrc")
+            Assert.Equal("deli, by weight *W", Line.GetFieldString("Desc2"))
+        End Using
     End Sub
 
     ''' <summary>Voucher cache add-on: a voucher is cached as it changes, a receipt is not.</summary>

@@ -19,7 +19,7 @@ Public Class ScaleTests
     <InlineData(Scale.ScaleTypes.CAS_PD_Series_Type_2, "W", "10", Stx & "01234" & vbCr, "Over Capacity", "lb")>
     <InlineData(Scale.ScaleTypes.SalterBrecknell_ESA_Series, "Q" & vbCrLf, "", "ST,GS,+   1.25kg" & vbCrLf, "1.25", "kg")>
     Public Sub ReadsEachReply(type As Scale.ScaleTypes, command As String, capacity As String, reply As String, weight As String, uom As String)
-        Using New FakeScale(type, capacity, command, reply)
+        Using Reading(type, capacity, command, reply)
             Assert.True(WaitFor(Function() ScaleCommunication.IsConnected))
             Assert.Equal(weight, ScaleCommunication.Weight)
             Assert.Equal(uom, ScaleCommunication.UoM)
@@ -33,7 +33,7 @@ Public Class ScaleTests
         Dim scanned As ScaleCommunication.BarcodeScannedEventHandler = Sub(sender, e) barcode = e.Barcode
         AddHandler ScaleCommunication.BarcodeScanned, scanned
         Try
-            Using New FakeScale(Scale.ScaleTypes.Magellan_8500_Series, "", "S14" & vbCr, "S08A012345678905" & vbCr & "S1440125" & vbCr, "S1440125" & vbCr)
+            Using Reading(Scale.ScaleTypes.Magellan_8500_Series, "", "S14" & vbCr, "S08A012345678905" & vbCr & "S1440125" & vbCr, "S1440125" & vbCr)
                 Assert.True(WaitFor(Function() barcode IsNot Nothing AndAlso ScaleCommunication.IsConnected))
                 Assert.Equal("012345678905", barcode)
                 Assert.Equal("1.25", ScaleCommunication.Weight)
@@ -50,7 +50,7 @@ Public Class ScaleTests
         Dim stopped As ScaleCommunication.ScaleStoppedRespondingEventHandler = Sub(sender, e) Threading.Interlocked.Increment(reports)
         AddHandler ScaleCommunication.ScaleStoppedResponding, stopped
         Try
-            Using New FakeScale(Scale.ScaleTypes.CAS_PD_Series_Type_2, "", "W", Stx & "01234" & vbCr, Nothing)
+            Using Reading(Scale.ScaleTypes.CAS_PD_Series_Type_2, "", "W", Stx & "01234" & vbCr, Nothing)
                 Assert.True(WaitFor(Function() ScaleCommunication.IsConnected))
                 Assert.True(WaitFor(Function() reports > 0))
                 ' Three more polls that get no answer.
@@ -69,7 +69,7 @@ Public Class ScaleTests
     Public Sub SharedReadWaitsThroughMotionForTheStableWeight()
         ' About a second of motion, then the stable weight.
         Dim replies As String() = Enumerable.Repeat(Stx & "?A" & vbCr, 5).Concat({Stx & "01234" & vbCr}).ToArray()
-        Using New FakeScale(Scale.ScaleTypes.CAS_PD_Series_Type_2, "", "W", replies)
+        Using Reading(Scale.ScaleTypes.CAS_PD_Series_Type_2, "", "W", replies)
             Assert.True(WaitFor(Function() ScaleCommunication.IsConnected))
             Assert.Equal("Motion", ScaleCommunication.Weight)
 
@@ -103,6 +103,14 @@ Public Class ScaleTests
         Assert.Equal({"abc", "7.5"}, typed)
     End Sub
 
+    ''' <summary>A fake scale of that type that ScaleCommunication reads.</summary>
+    Private Shared Function Reading(type As Scale.ScaleTypes, capacity As String, command As String, ParamArray replies() As String) As FakeScale
+        Dim scale As New FakeScale(command, replies)
+        ScaleCommunication.SetHardwareSettings(New Scale(type), scale.Port, capacity)
+        ScaleCommunication.StartReadingScaleData(True)
+        Return scale
+    End Function
+
     Private Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
         Dim deadline As Date = Now.AddSeconds(3)
         While Not condition() AndAlso Now < deadline
@@ -110,75 +118,5 @@ Public Class ScaleTests
         End While
         Return condition()
     End Function
-
-    ''' <summary>
-    ''' A pty pair made by socat in a temp folder: ScaleCommunication reads the given scale type on
-    ''' one end, and a thread on the other answers each read command with the next reply (the last
-    ''' one again and again; Nothing sends no answer). Disposing stops the reading and socat.
-    ''' </summary>
-    Private NotInheritable Class FakeScale
-        Implements IDisposable
-
-        Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Private ReadOnly Socat As Diagnostics.Process
-        Private ReadOnly Device As IO.Ports.SerialPort
-        Private ReadOnly Answering As Threading.Thread
-        Private Stopped As Boolean
-
-        Public Sub New(type As Scale.ScaleTypes, capacity As String, command As String, ParamArray replies() As String)
-            Directory.CreateDirectory(Folder)
-            Dim portPath As String = Path.Combine(Folder, "scale"), devicePath As String = Path.Combine(Folder, "device")
-            Socat = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("socat",
-                $"pty,raw,echo=0,link={portPath} pty,raw,echo=0,link={devicePath}") With {.UseShellExecute = False})
-            Try
-                Dim deadline As Date = Now.AddSeconds(5)
-                While Not (File.Exists(portPath) AndAlso File.Exists(devicePath)) AndAlso Now < deadline
-                    Threading.Thread.Sleep(20)
-                End While
-                Device = New IO.Ports.SerialPort(devicePath) With {.Encoding = Text.Encoding.GetEncoding(28591), .ReadTimeout = 50}
-                Device.Open()
-            Catch
-                If Not Socat.HasExited Then Socat.Kill()
-                Throw
-            End Try
-            Answering = New Threading.Thread(Sub() Answer(command, replies)) With {.IsBackground = True}
-            Answering.Start()
-
-            ScaleCommunication.SetHardwareSettings(New Scale(type), portPath, capacity)
-            ScaleCommunication.StartReadingScaleData(True)
-        End Sub
-
-        Private Sub Answer(command As String, replies() As String)
-            Dim buffer(255) As Byte
-            Dim received As String = String.Empty
-            Dim answered As Integer = 0
-            While Not Stopped
-                Try
-                    received &= Device.Encoding.GetString(buffer, 0, Device.Read(buffer, 0, buffer.Length))
-                Catch ex As TimeoutException
-                Catch ex As Exception
-                    Exit While
-                End Try
-                Dim at As Integer = received.IndexOf(command, StringComparison.Ordinal)
-                While at >= 0
-                    received = received.Substring(at + command.Length)
-                    Dim reply As String = replies(Math.Min(answered, replies.Length - 1))
-                    answered += 1
-                    If reply IsNot Nothing Then Device.Write(reply)
-                    at = received.IndexOf(command, StringComparison.Ordinal)
-                End While
-            End While
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            ScaleCommunication.StopReadingScaleData()
-            Stopped = True
-            Answering.Join(1000)
-            Device.Close()
-            If Not Socat.HasExited Then Socat.Kill()
-            Socat.WaitForExit()
-            Directory.Delete(Folder, True)
-        End Sub
-    End Class
 
 End Class

@@ -86,3 +86,72 @@ Friend Module TestHost
     End Function
 
 End Module
+
+''' <summary>
+''' A scale on a pty pair made by socat in a temp folder: ScaleCommunication reads the end at Port,
+''' and a thread on the other answers each read command with the next reply (the last one again
+''' and again; Nothing sends no answer). Disposing stops the reading and socat.
+''' </summary>
+Friend NotInheritable Class FakeScale
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+    Private ReadOnly Socat As Diagnostics.Process
+    Private ReadOnly Device As IO.Ports.SerialPort
+    Private ReadOnly Answering As Threading.Thread
+    Private Stopped As Boolean
+
+    Public ReadOnly Port As String = Path.Combine(Folder, "scale")
+
+    Public Sub New(command As String, ParamArray replies() As String)
+        Directory.CreateDirectory(Folder)
+        Dim portPath As String = Port, devicePath As String = Path.Combine(Folder, "device")
+        Socat = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("socat",
+            $"pty,raw,echo=0,link={portPath} pty,raw,echo=0,link={devicePath}") With {.UseShellExecute = False})
+        Try
+            Dim deadline As Date = Now.AddSeconds(5)
+            While Not (File.Exists(portPath) AndAlso File.Exists(devicePath)) AndAlso Now < deadline
+                Threading.Thread.Sleep(20)
+            End While
+            Device = New IO.Ports.SerialPort(devicePath) With {.Encoding = Text.Encoding.GetEncoding(28591), .ReadTimeout = 50}
+            Device.Open()
+        Catch
+            If Not Socat.HasExited Then Socat.Kill()
+            Throw
+        End Try
+        Answering = New Threading.Thread(Sub() Answer(command, replies)) With {.IsBackground = True}
+        Answering.Start()
+    End Sub
+
+    Private Sub Answer(command As String, replies() As String)
+        Dim buffer(255) As Byte
+        Dim received As String = String.Empty
+        Dim answered As Integer = 0
+        While Not Stopped
+            Try
+                received &= Device.Encoding.GetString(buffer, 0, Device.Read(buffer, 0, buffer.Length))
+            Catch ex As TimeoutException
+            Catch ex As Exception
+                Exit While
+            End Try
+            Dim at As Integer = received.IndexOf(command, StringComparison.Ordinal)
+            While at >= 0
+                received = received.Substring(at + command.Length)
+                Dim reply As String = replies(Math.Min(answered, replies.Length - 1))
+                answered += 1
+                If reply IsNot Nothing Then Device.Write(reply)
+                at = received.IndexOf(command, StringComparison.Ordinal)
+            End While
+        End While
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ScaleCommunication.StopReadingScaleData()
+        Stopped = True
+        Answering.Join(1000)
+        Device.Close()
+        If Not Socat.HasExited Then Socat.Kill()
+        Socat.WaitForExit()
+        Directory.Delete(Folder, True)
+    End Sub
+End Class
