@@ -72,11 +72,7 @@ Public Class HostJobTests
     Public Sub ReceiptScanHandlerTurnsAWeightAndPriceLabelIntoItsItemAndQuantity()
         Start("")
         Host.OpenReceipt()
-        Assert.Contains("AbilityScaleReceiptScanHandler returned ""001001Q0150P0525""", Said(Sub() Host.Scan("001001Q0150P0525", False)))
-        Assert.Empty(Host.Document.Lines)
-
-        APP_Globals.IntegratedScaleLicenseIsValid = True
-        Host.Scan("001001Q0150P0525", False)
+        ScanUnlicensedThenLicensed("AbilityScaleReceiptScanHandler", "001001Q0150P0525", False)
 
         AssertLine({1001D, 1.5D, 5.25D, 7.875D}, "ItemNum", "Qty", "InvcItemPrc", "ExtPrc")
         Assert.Equal("sold by weight *W", Line.GetFieldString("Desc2"))
@@ -87,11 +83,7 @@ Public Class HostJobTests
     Public Sub VoucherScanHandlerTurnsAWeightLabelIntoItsItemAndQuantity()
         Start("VoucherTagsContainWeight=True")
         Host.OpenVoucher()
-        Assert.Contains("AbilityScaleVoucherScanHandler returned ""201001001255""", Said(Sub() Host.Scan("201001001255", False)))
-        Assert.Empty(Host.Document.Lines)
-
-        APP_Globals.IntegratedScaleLicenseIsValid = True
-        Host.Scan("201001001255", False)
+        ScanUnlicensedThenLicensed("AbilityScaleVoucherScanHandler", "201001001255", False)
 
         AssertLine({1001D, 1.25D, 3.1D, 3.875D}, "ItemNum", "ItmRcvd", "VouItmCost", "ExtCost")
         Assert.Equal("sold by weight *W", Line.GetFieldString("Desc2"))
@@ -140,11 +132,7 @@ Public Class HostJobTests
     Public Sub ZenlenixReceiptHandlerTurnsALotBarcodeIntoItsItemAndQuantity()
         Start("")
         Host.OpenReceipt()
-        Assert.Contains("ZenlenixScaleReceiptScanHandler returned ""020100101299120524471""", Said(Sub() Host.Scan("020100101299120524471", True)))
-        Assert.Empty(Host.Document.Lines)
-
-        APP_Globals.IntegratedScaleLicenseIsValid = True
-        Host.Scan("020100101299120524471", True)
+        ScanUnlicensedThenLicensed("ZenlenixScaleReceiptScanHandler", "020100101299120524471", True)
 
         AssertLine({1001D, 2.6D, 2.6D, 4.99D, 12.99D}, "ItemNum", "Qty", "Size", "InvcItemPrc", "ExtPrc")
         Assert.Equal("471", Line.GetFieldString("SerialNum"))
@@ -155,11 +143,7 @@ Public Class HostJobTests
     Public Sub ZenlenixVoucherHandlerTurnsAnExtendedBarcodeIntoItsItemQuantityAndUnit()
         Start("")
         Host.OpenVoucher()
-        Assert.Contains("ZenlenixScaleVoucherScanHandler returned ""4200000100302500018002""", Said(Sub() Host.Scan("4200000100302500018002", True)))
-        Assert.Empty(Host.Document.Lines)
-
-        APP_Globals.IntegratedScaleLicenseIsValid = True
-        Host.Scan("4200000100302500018002", True)
+        ScanUnlicensedThenLicensed("ZenlenixScaleVoucherScanHandler", "4200000100302500018002", True)
 
         AssertLine({1003D, 2.5D, 18D, 45D}, "ItemNum", "ItmRcvd", "VouItmCost", "ExtCost")
         Assert.Equal({"bag", "loose, by weight *W"}, {Line.GetFieldString("UnitOfMeasure"), Line.GetFieldString("Desc2")})
@@ -192,6 +176,18 @@ Public Class HostJobTests
         APP_Globals.CachedReceiptEntity = Nothing
         APP_Globals.CachedVoucherEntity = Nothing
         RemoveSettings()
+    End Sub
+
+    ''' <summary>
+    ''' Scans the label without a licence, when the handler hands it back unchanged and nothing is
+    ''' added, then with one.
+    ''' </summary>
+    Private Sub ScanUnlicensedThenLicensed(handler As String, label As String, barcode As Boolean)
+        Assert.Contains(handler & " returned """ & label & """", Said(Sub() Host.Scan(label, barcode)))
+        Assert.Empty(Host.Document.Lines)
+
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.Scan(label, barcode)
     End Sub
 
     ''' <summary>The document's single line.</summary>
