@@ -78,6 +78,18 @@ Public Class HostJobTests
         Assert.Equal("sold by weight *W", Line.GetFieldString("Desc2"))
     End Sub
 
+    ''' <summary>Receipt scan handler, a price label with the item code 00000: the misc item at the label's price.</summary>
+    <Fact>
+    Public Sub ReceiptScanHandlerAddsTheMiscItemForCodeZero()
+        Start("")
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
+
+        Host.Scan("200000012345", False)
+
+        AssertLine({1000000009D, 1D, 12.34D, 12.34D}, "ItemNum", "Qty", "InvcItemPrc", "ExtPrc")
+    End Sub
+
     ''' <summary>Voucher scan handler, a weight label (by the voucher's own setting): 1.25 lb received at the item's cost.</summary>
     <Fact>
     Public Sub VoucherScanHandlerTurnsAWeightLabelIntoItsItemAndQuantity()
