@@ -4,8 +4,9 @@
 # /tmp/scale-dev the device's. The device answers as $SCALE_TYPE (CAS_PD_Series_Type_2 unless set;
 # or Magellan_8500_Series) with what is written to the file /tmp/scale-weight, e.g.
 # `echo 1.25 > /tmp/scale-weight`, `echo motion > ...`, `echo label 012345678905 > ...`
-# (see stubs/ScaleDevice/ScaleDevice.vb). Run from the repository root after dotnet build.
+# (see stubs/ScaleDevice/ScaleDevice.vb). It builds first.
 cd "$(dirname "$0")/.." || exit 1
+dotnet build GarvoMex.sln -nologo -v q >/dev/null || exit 1
 export MONO_IOMAP=all MONO_CONFIG=$(mktemp /tmp/mono-serial.XXXXXX)
 trap 'kill $device $socat 2>/dev/null; rm -f "$MONO_CONFIG"' EXIT
 trap 'exit 1' INT TERM
