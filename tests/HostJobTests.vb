@@ -120,6 +120,44 @@ Public Class HostJobTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Receipt worker, a label that a scanner-scale reads: a weight label that is no item's UPC
+    ''' (LookupMatchingUPC) becomes its item with the label's weight.
+    ''' </summary>
+    <Fact>
+    Public Sub ReceiptWorkerAddsTheLabelAScannerScaleReads()
+        Using scale As New FakeScale("S14" & vbCr, "S08A201001001255" & vbCr & "S1440000" & vbCr, "S1440000" & vbCr)
+            Start("EnableScale=True;ScaleType=Magellan_8500_Series;TagsContainWeight=True;LookupMatchingUPC=True;SerialPort=" & scale.Port)
+            APP_Globals.IntegratedScaleLicenseIsValid = True
+            Host.OpenReceipt()
+            Dim deadline As Date = Now.AddSeconds(3)
+            While Not Host.Document.Lines.Any() AndAlso Now < deadline
+                Application.DoEvents()
+            End While
+
+            AssertLine({1001D, 1.25D, 4.99D, 6.2375D}, "ItemNum", "Qty", "InvcItemPrc", "ExtPrc")
+        End Using
+    End Sub
+
+    ''' <summary>Receipt worker on tender: a weighed-out truck line saves its lighter weight as the truck's tare.</summary>
+    <Fact>
+    Public Sub ReceiptWorkerSavesTheTruckTareOnTender()
+        Start("EnableScale=True;SerialPort=" & Path.Combine(Path.GetTempPath(), "no-scale"))
+        StoreTruck("TK8", 820001, 14000)
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
+        Host.Scan("2001", False)
+        Line.SetFieldString("Desc2", String.Join(vbLf, "Truck ID: TK8", "Time In: 3/1/2024 8:00 AM", "Weight In: 52000", "Time Out: 3/1/2024 9:30 AM",
+                                                 "Weight Out: 18000", "Net Weight: 34000 lbs. / 17 tons", " *W"))
+
+        Host.Tender()
+
+        Using db As New SQLiteConnection("Data Source=" & APP_Config.getAppSetting("DBPath"))
+            db.Open()
+            Assert.Equal(18000.0, New SQLiteCommand("SELECT TareValue FROM TruckTares ORDER BY rowid DESC LIMIT 1", db).ExecuteScalar())
+        End Using
+    End Sub
+
     ''' <summary>Voucher cache add-on: a voucher is cached as it changes, a receipt is not.</summary>
     <Fact>
     Public Sub VoucherCacheKeepsTheLatestVoucher()
