@@ -7,7 +7,8 @@ dotnet build GarvoMex.sln -nologo -v q || exit 1
 export MONO_IOMAP=all
 export MONO_CONFIG=$(mktemp)
 sh stubs/ScaleDevice/mono-serial-config.sh "$MONO_CONFIG" || exit 1
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+packages=$(dotnet nuget locals global-packages --list | sed "s/^global-packages: *//")
+runner=$(ls "$packages"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe) || exit 1
 out=$(mktemp)
 x=""; [ -z "${DISPLAY:-}" ] && x="xvfb-run -a"
 $x mono "$runner" tests/bin/Debug/net48/GarvoMex.Tests.dll -noshadow -noappdomain -parallel none 2>&1 | tee "$out"
