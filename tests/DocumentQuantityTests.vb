@@ -21,8 +21,7 @@ Public Class DocumentQuantityTests
     Public Sub TotalPriceLabelSetsTheLine(settings As String, itemNumber As String, labelTotal As Double, lineTax As Double,
                                           discount As Double, qty As Double, price As Double, extended As Double)
         Apply(settings)
-        Dim host As New PosService(New PosStore(Path.Combine(Path.GetDirectoryName(GetType(PosStore).Assembly.Location), "PosHostData.xml"))) With
-            {.ShowMessageBoxes = False}
+        Dim host As PosService = HostService()
         Dim receipt As New PosDocument(host, POSSchemaType.SalesReceipt)
         receipt.AddItem(itemNumber)
         receipt.SetFieldValue("DiscPrc", discount)
@@ -48,8 +47,7 @@ Public Class DocumentQuantityTests
     <Fact>
     Public Sub WeightLotLabelOnAVoucherReceivesTheWeight()
         Apply("VoucherTagsContainWeight=True")
-        Dim host As New PosService(New PosStore(Path.Combine(Path.GetDirectoryName(GetType(PosStore).Assembly.Location), "PosHostData.xml"))) With
-            {.ShowMessageBoxes = False}
+        Dim host As PosService = HostService()
         Dim voucher As New PosDocument(host, POSSchemaType.Voucher)
         voucher.AddItem("1001")
         Dim data = Tuple.Create(Of ScannedItemInfo, IPOSEntity)(

@@ -31,6 +31,11 @@ Friend Module TestHost
         Return host
     End Function
 
+    ''' <summary>The host stand-in's service over its data file, with no screen; messages go to the console.</summary>
+    Function HostService() As PosHost.PosService
+        Return New PosHost.PosService(New PosHost.PosStore(Path.Combine(TestFolder, "PosHostData.xml"))) With {.ShowMessageBoxes = False}
+    End Function
+
     ''' <summary>
     ''' Runs action; when it shows a form of type T, answer is called with it on this thread (from a
     ''' timer that the form's modal loop runs).

@@ -13,7 +13,7 @@ Public Class TruckLineTests
         Dim weighedIn As New APP_Common.ScaleFields With {.TruckID = "ABC123", .TimeIn = "3/1/2024 8:00 AM",
             .WeightIn = "42000", .Origin = "North Yard", .Destination = "Mill"}
 
-        Dim receipt As New PosDocument(New PosService(New PosStore(Path.Combine(Path.GetDirectoryName(GetType(PosStore).Assembly.Location), "PosHostData.xml"))), POSSchemaType.SalesReceipt)
+        Dim receipt As New PosDocument(HostService(), POSSchemaType.SalesReceipt)
         receipt.AddItem("2001")
         receipt.SelectedItem.SetFieldString("Desc2", APP_Common.FormatTruckScaleLineItemDesc(weighedIn, "tons"))
 
