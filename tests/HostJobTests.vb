@@ -215,8 +215,7 @@ Public Class HostJobTests
     End Sub
 
     Private Shared Sub RemoveSettings()
-        SQLiteConnection.ClearAllPools()
-        If Directory.Exists(APP_Common.configDirPath) Then Directory.Delete(APP_Common.configDirPath, True)
+        DeleteSettingsFolder(APP_Common.configDirPath)
     End Sub
 
     ''' <summary>The host goes first: its screen's workers let go of the scale only while the licence flag holds.</summary>

@@ -10,8 +10,7 @@ Public Class SetupJobTests
     Private Shared ReadOnly Folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AlroLor", "GarvoMex")
 
     Public Sub New()
-        SQLiteConnection.ClearAllPools()
-        If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
+        DeleteSettingsFolder(Folder)
     End Sub
 
     <Fact>

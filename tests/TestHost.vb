@@ -1,5 +1,6 @@
 Imports System.ComponentModel.Composition
 Imports System.ComponentModel.Composition.Hosting
+Imports System.Data.SQLite
 
 ''' <summary>
 ''' The add-on as the program joins it: the host stand-in composing it through MEF, and a way to
@@ -30,6 +31,23 @@ Friend Module TestHost
         host.Start()
         Return host
     End Function
+
+    ''' <summary>
+    ''' Deletes the add-on's settings folder. Its log is written there as well, also from other
+    ''' threads (finalizers, the scale reader), so a log file may come in while the folder is being
+    ''' deleted: then the delete is tried again.
+    ''' </summary>
+    Sub DeleteSettingsFolder(folder As String)
+        SQLiteConnection.ClearAllPools()
+        For attempt As Integer = 1 To 10
+            Try
+                If Directory.Exists(folder) Then Directory.Delete(folder, True)
+                Return
+            Catch ex As IOException When attempt < 10
+                Threading.Thread.Sleep(50)
+            End Try
+        Next
+    End Sub
 
     ''' <summary>The host stand-in's service over its data file, with no screen; messages go to the console.</summary>
     Function HostService() As PosHost.PosService

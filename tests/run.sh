@@ -16,5 +16,7 @@ rc=${PIPESTATUS[0]}
 total=$(grep -oP 'Total: \K\d+' "$out" | tail -1); failed=$(grep -oP 'Failed: \K\d+' "$out" | tail -1)
 errors=$(grep -oP 'Errors: \K\d+' "$out" | tail -1); skipped=$(grep -oP 'Skipped: \K\d+' "$out" | tail -1)
 failed=$(( ${failed:-0} + ${errors:-0} ))
+# The failures again at the end, where a shortened log still shows them.
+grep -A6 "\[FAIL\]" "$out"
 echo "$(( ${total:-0} - failed - ${skipped:-0} )) passed, $failed failed"
 [ "$rc" -eq 0 ] && [ -n "$total" ] && [ "$failed" -eq 0 ]
