@@ -22,15 +22,24 @@ Public Class HostJobTests
         Host.ChooseCustomer("C100")
 
         Dim before As String = Stamp()
-        WhileShown(Of frmStoredTares)(Sub(tares)
-                                          tares.DataGridView1.Rows.Cast(Of DataGridViewRow)().Single(Function(x) CStr(x.Cells("LicensePlate").Value) = "TK4").Selected = True
-                                          tares.cmdSetReceivingMode.PerformClick()
-                                      End Sub,
-                                      Sub() WhileEachShown(Answer("52000"), Sub() Assert.True(Host.PressButton("Select Truck"))))
+        ReceiveTruck("TK4", "52000", Sub() Assert.True(Host.PressButton("Select Truck")))
 
-        AssertStamped(Function(t) String.Join(vbLf, "/*", "Truck ID: TK4", "Time In: " & t, "Truck Weight: 14000", "Weight In: 52000", "*/"),
-                      Host.Document.GetFieldString("Comments"), before)
+        AssertTruckBlock("TK4", "14000", "52000", before)
         Assert.Equal({2001L}, Host.Document.Lines.Select(Function(x) x.GetFieldValue(Of Long)("ItemNum")))
+    End Sub
+
+    ''' <summary>A truck ticket typed: the truck's customer is set, the truck picked, and the weight read goes into the truck block.</summary>
+    <Fact>
+    Public Sub TruckTicketWritesTheWeightReadIntoTheTruckBlock()
+        Start("AllowScrapFunctions=True;TruckScaleMode=Mixed;EnableScale=False")
+        StoreTruck("TK9", 820001, 15000)
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
+
+        Dim before As String = Stamp()
+        ReceiveTruck("TK9", "47000", Sub() Host.Scan("TTK9", False))
+
+        AssertTruckBlock("TK9", "15000", "47000", before)
     End Sub
 
     ''' <summary>Weigh In Truck on a line with no truck: asks for one, writes the weight in; no net weight yet.</summary>
@@ -108,15 +117,28 @@ Public Class HostJobTests
             Start("EnableScale=True;SerialPort=" & scale.Port)
             APP_Globals.IntegratedScaleLicenseIsValid = True
             Host.OpenReceipt()
-            Dim deadline As Date = Now.AddSeconds(3)
-            While Not ScaleCommunication.IsConnected AndAlso Now < deadline
-                Application.DoEvents()
-            End While
+            AwaitScale()
 
             Host.Scan("1002", False)
 
             AssertLine({1002D, 1.25D, 6.49D, 8.1125D}, "ItemNum", "Qty", "InvcItemPrc", "ExtPrc")
             Assert.Equal("deli, by weight *W", Line.GetFieldString("Desc2"))
+        End Using
+    End Sub
+
+    ''' <summary>Receipt worker, a lot label's line: marked as weighed, so the label's weight and price stay and the scale's 1.10 is not read.</summary>
+    <Fact>
+    Public Sub ReceiptWorkerKeepsTheWeightOfALotLabel()
+        Using scale As New FakeScale("W", ChrW(2) & "00110" & vbCr)
+            Start("EnableScale=True;SerialPort=" & scale.Port)
+            APP_Globals.IntegratedScaleLicenseIsValid = True
+            Host.OpenReceipt()
+            AwaitScale()
+
+            Host.Scan("020100101299120524471", True)
+
+            AssertLine({1001D, 2.6D, 12.99D}, "ItemNum", "Qty", "ExtPrc")
+            Assert.EndsWith(" *W", Line.GetFieldString("Desc2"))
         End Using
     End Sub
 
@@ -237,6 +259,28 @@ Public Class HostJobTests
 
         APP_Globals.IntegratedScaleLicenseIsValid = True
         Host.Scan(label, barcode)
+    End Sub
+
+    Private Shared Sub AwaitScale()
+        Dim deadline As Date = Now.AddSeconds(3)
+        While Not ScaleCommunication.IsConnected AndAlso Now < deadline
+            Application.DoEvents()
+        End While
+    End Sub
+
+    ''' <summary>Runs action, picking the truck of that plate for receiving in the stored tares dialog and answering the weight prompt with the weight.</summary>
+    Private Shared Sub ReceiveTruck(plate As String, weight As String, action As Action)
+        WhileShown(Of frmStoredTares)(Sub(tares)
+                                          tares.DataGridView1.Rows.Cast(Of DataGridViewRow)().Single(Function(x) CStr(x.Cells("LicensePlate").Value) = plate).Selected = True
+                                          tares.cmdSetReceivingMode.PerformClick()
+                                      End Sub,
+                                      Sub() WhileEachShown(Answer(weight), action))
+    End Sub
+
+    ''' <summary>The receipt comments begin with the truck block of a truck received.</summary>
+    Private Sub AssertTruckBlock(plate As String, tare As String, weightIn As String, before As String)
+        AssertStamped(Function(t) String.Join(vbLf, "/*", "Truck ID: " & plate, "Time In: " & t, "Truck Weight: " & tare, "Weight In: " & weightIn, "*/"),
+                      Host.Document.GetFieldString("Comments"), before)
     End Sub
 
     ''' <summary>The document's single line.</summary>

@@ -1087,6 +1087,7 @@ Module APP_Common
                 End If
                 APP_Display.Display.CenterByHWND(POShandle, resetTare, False, 0)
                 resetTare.ShowDialog()
+                inTransitWeight = ScaleManagment.ReadSharedScaleWeight(True, CInt(getAppSetting("StableWeightTimeout")))
 
                 ' This is checked again after the tare dialog closes. 0 means no tare was chosen
                 ' and the comments are left unchanged.
@@ -1754,6 +1755,7 @@ Module APP_Common
                         If getAppSetting(TagsContainWeightField) = "True" Then
                             ItemView.SelectedItem.SetFieldValue(Of Double)(QtyFieldName, data.Item1.unitWeight)
                             ItemView.SelectedItem.SetFieldValue(Of Double)("Size", data.Item1.unitWeight)
+                            ItemView.SelectedItem.SetFieldValue(Of String)("Desc2", ScaleFields)
                         ElseIf getAppSetting(TagsContainWeightField) = "False" Then
 
                             Dim QuantityInThings As Decimal = 0
@@ -1765,6 +1767,7 @@ Module APP_Common
                             ' Size gets the calculated quantity even when reverse calculation is
                             ' off and the line quantity is left unchanged.
                             ItemView.SelectedItem.SetFieldValue(Of Decimal)("Size", QuantityInThings)
+                            ItemView.SelectedItem.SetFieldValue(Of String)("Desc2", ScaleFields)
 
                         ElseIf getAppSetting(TagsContainWeightField) = "None" Then
 

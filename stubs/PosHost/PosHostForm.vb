@@ -63,6 +63,7 @@ Public Class PosHostForm
         Service = New PosService(New PosStore(Path.Combine(Path.GetDirectoryName(GetType(PosHostForm).Assembly.Location), "PosHostData.xml")))
         Service.WhenDocumentChanged.Subscribe(Sub(changed) OnDocumentChanged())
         BuildScreen()
+        AddHandler Application.Idle, AddressOf EnableFormsAfterHiddenDialogs
     End Sub
 
     Public ReadOnly Property Service As PosService
@@ -203,6 +204,7 @@ Public Class PosHostForm
     End Sub
 
     Protected Overrides Sub Dispose(disposing As Boolean)
+        If disposing Then RemoveHandler Application.Idle, AddressOf EnableFormsAfterHiddenDialogs
         If disposing AndAlso _container IsNot Nothing Then
             CloseScreen()
             DisposeParts(_systemAddons)
@@ -210,6 +212,19 @@ Public Class PosHostForm
             _container = Nothing
         End If
         MyBase.Dispose(disposing)
+    End Sub
+
+    ''' <summary>
+    ''' Under Mono a modal dialog that ends by being hidden (as the add-on's tare dialogs do) leaves
+    ''' every other form disabled; Windows enables them again. So once no modal dialog is showing,
+    ''' the disabled forms of this thread are enabled.
+    ''' </summary>
+    Private Sub EnableFormsAfterHiddenDialogs(sender As Object, e As EventArgs)
+        Dim forms As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(x) Not x.InvokeRequired).ToList()
+        If forms.Any(Function(x) x.Modal AndAlso x.Visible) Then Return
+        For Each form As Form In forms.Where(Function(x) Not x.Enabled)
+            form.Enabled = True
+        Next
     End Sub
 
     Private Sub OpenScreen(schemaType As POSSchemaType, areas As POSArea())
