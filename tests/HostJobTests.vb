@@ -114,10 +114,7 @@ Public Class HostJobTests
     <Fact>
     Public Sub ReceiptWorkerWeighsAByWeightItem()
         Using scale As New FakeScale("W", ChrW(2) & "00125" & vbCr)
-            Start("EnableScale=True;SerialPort=" & scale.Port)
-            APP_Globals.IntegratedScaleLicenseIsValid = True
-            Host.OpenReceipt()
-            AwaitScale()
+            OpenReceiptOnScale(scale)
 
             Host.Scan("1002", False)
 
@@ -130,10 +127,7 @@ Public Class HostJobTests
     <Fact>
     Public Sub ReceiptWorkerKeepsTheWeightOfALotLabel()
         Using scale As New FakeScale("W", ChrW(2) & "00110" & vbCr)
-            Start("EnableScale=True;SerialPort=" & scale.Port)
-            APP_Globals.IntegratedScaleLicenseIsValid = True
-            Host.OpenReceipt()
-            AwaitScale()
+            OpenReceiptOnScale(scale)
 
             Host.Scan("020100101299120524471", True)
 
@@ -261,7 +255,11 @@ Public Class HostJobTests
         Host.Scan(label, barcode)
     End Sub
 
-    Private Shared Sub AwaitScale()
+    ''' <summary>Starts the host with the scale on that port and the licence flag set, opens a receipt and waits for the scale to connect.</summary>
+    Private Sub OpenReceiptOnScale(scale As FakeScale)
+        Start("EnableScale=True;SerialPort=" & scale.Port)
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
         Dim deadline As Date = Now.AddSeconds(3)
         While Not ScaleCommunication.IsConnected AndAlso Now < deadline
             Application.DoEvents()
