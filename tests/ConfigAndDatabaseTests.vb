@@ -47,6 +47,15 @@ Public Class ConfigAndDatabaseTests
         Assert.True(File.Exists(Folder & "IntegratedScaleOld.config"))
     End Sub
 
+    ''' <summary>A config file that cannot be written is reported, not taken as made.</summary>
+    <Fact>
+    Public Sub ConfigThatCannotBeWrittenFailsTheValidation()
+        Dim blocked As String = Folder & "Blocked.config"
+        Directory.CreateDirectory(blocked)
+
+        Assert.False(APP_Config.ValidateAppConfig(Folder, blocked))
+    End Sub
+
     ''' <summary>
     ''' An old file, with a version below 1.01 or none at all, is moved aside and rebuilt, and its
     ''' trucks and tares are copied over with their ids, so each tare still belongs to its truck.

@@ -123,6 +123,40 @@ Public Class HostJobTests
         End Using
     End Sub
 
+    ''' <summary>Receipt worker, the tare prompt: text that is no number is not taken; the tare typed then is taken off the 1.25 read.</summary>
+    <Fact>
+    Public Sub ReceiptWorkerTakesTheTareTypedAtThePrompt()
+        Using scale As New FakeScale("W", ChrW(2) & "00125" & vbCr)
+            OpenReceiptOnScale(scale, "PromptForTare=True")
+            Dim stayedOpen As Boolean
+            WhileShown(Of frmPromptTare)(Sub(prompt)
+                                              prompt.cmbTareValues.Text = "abc"
+                                              prompt.btnUseTare.PerformClick()
+                                              stayedOpen = prompt.Visible
+                                              prompt.cmbTareValues.Text = "0.25"
+                                              prompt.btnUseTare.PerformClick()
+                                          End Sub, Sub() Host.Scan("1002", False))
+
+            Assert.True(stayedOpen)
+            AssertLine({1002D, 1D}, "ItemNum", "Qty")
+        End Using
+    End Sub
+
+    ''' <summary>Receipt worker for random weight alone (no scale): once disposed it no longer takes in receipts.</summary>
+    <Fact>
+    Public Sub ReceiptWorkerForRandomWeightLetsGoOfReceiptsWhenDisposed()
+        Start("EnableScale=False")
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenReceipt()
+        Host.CloseScreen()
+        APP_Globals.CachedReceiptEntity = Nothing
+
+        Dim receipt As New PosHost.PosDocument(Host.Service, POSSchemaType.SalesReceipt)
+        receipt.AddItem("1004")
+
+        Assert.Null(APP_Globals.CachedReceiptEntity)
+    End Sub
+
     ''' <summary>Receipt worker, a lot label's line: marked as weighed, so the label's weight and price stay and the scale's 1.10 is not read.</summary>
     <Fact>
     Public Sub ReceiptWorkerKeepsTheWeightOfALotLabel()
@@ -172,6 +206,24 @@ Public Class HostJobTests
             db.Open()
             Assert.Equal(18000.0, New SQLiteCommand("SELECT TareValue FROM TruckTares ORDER BY rowid DESC LIMIT 1", db).ExecuteScalar())
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Voucher scan handlers (typed and barcode), a misc-item label while no voucher is cached:
+    ''' nothing is added, and the next item is not given the label's quantity.
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub VoucherHandlerWithNoCachedVoucherLeavesTheMiscLabel(barcode As Boolean)
+        Start("")
+        APP_Globals.IntegratedScaleLicenseIsValid = True
+        Host.OpenVoucher()
+
+        Host.Scan("200000012345", barcode)
+        Host.Scan("1004", False)
+
+        AssertLine({1004D, 1D}, "ItemNum", "ItmRcvd")
     End Sub
 
     ''' <summary>Voucher cache add-on: a voucher is cached as it changes, a receipt is not.</summary>
@@ -255,9 +307,9 @@ Public Class HostJobTests
         Host.Scan(label, barcode)
     End Sub
 
-    ''' <summary>Starts the host with the scale on that port and the licence flag set, opens a receipt and waits for the scale to connect.</summary>
-    Private Sub OpenReceiptOnScale(scale As FakeScale)
-        Start("EnableScale=True;SerialPort=" & scale.Port)
+    ''' <summary>Starts the host with the scale on that port (and these settings) and the licence flag set, opens a receipt and waits for the scale to connect.</summary>
+    Private Sub OpenReceiptOnScale(scale As FakeScale, Optional settings As String = "")
+        Start("EnableScale=True;SerialPort=" & scale.Port & ";" & settings)
         APP_Globals.IntegratedScaleLicenseIsValid = True
         Host.OpenReceipt()
         Dim deadline As Date = Now.AddSeconds(3)

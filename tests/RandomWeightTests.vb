@@ -34,6 +34,16 @@ Public Class RandomWeightTests
                                           If(item.DatePrinted = Nothing, "", item.DatePrinted.ToString("yyyy-MM-dd"))))
     End Sub
 
+    ''' <summary>GS1 data whose identifier 32 has no unit digit after it ends there, keeping the fields before it.</summary>
+    <Fact>
+    Public Sub GS1WeightIdentifierWithNoUnitDigitEndsTheParse()
+        Dim parse = Threading.Tasks.Task.Run(Function() APP_Common.ParseRandomWeightBarcode(APP_Common.QBPOSDocumentType.SalesReceipt, "01000123456789053202001250" & "32" & ChrW(29)))
+
+        Assert.True(parse.Wait(10000))
+        Assert.Equal("12345678905", parse.Result.itemUPC)
+        Assert.Equal(12.5, parse.Result.unitWeight, 6)
+    End Sub
+
     ''' <summary>An ordinary product code, or GS1 data without a weight, is no random-weight label.</summary>
     <Theory>
     <InlineData("012345678905")>

@@ -56,12 +56,21 @@ Public Class SetupJobTests
             setAppSetting("ScaleUOM", "lb")
             setAppSetting("TagsContainWeight", "True")
             setAppSetting("TruckScaleMode", "Mixed")
+            ' An empty Boolean setting reads as unchecked, and the settings after it still load.
+            setAppSetting("UseExpandedTotalPrice", "")
+            setAppSetting("LookupMatchingUPC", "True")
             LicAllowsTruckScaleFeatures = True
+            Dim stopBits As New List(Of String)
             InInterview(host, Sub(i)
                                   Assert.Equal("by the pound", i.WeighedItemOptions.txtSearchText.Text)
                                   Assert.Equal("lb", i.HardwareOptions.cmbScaleUoM.Text)
                                   Assert.True(i.RandomWeight.optLabelsContainWeight.Checked)
+                                  Assert.True(i.RandomWeight.chkLookupMatchingUPC.Checked)
                                   Assert.Equal("Mixed", i.TruckScaleOptions.cbTruckScaleMode.SelectedItem)
+                                  WhileShown(Of frmEditSerialSettings)(Sub(d)
+                                                                           stopBits.AddRange(d.cbStopBits.Items.Cast(Of String)())
+                                                                           d.btnCancel.PerformClick()
+                                                                       End Sub, Sub() i.HardwareOptions.btnEditSerialSettings.PerformClick())
 
                                   Dim pages As New List(Of Control) From {i.pMain.Controls(0)}
                                   While i.btnNext.Enabled
@@ -81,9 +90,19 @@ Public Class SetupJobTests
                                   i.HardwareOptions.cmbScaleUoM.Text = "kg"
                                   i.RandomWeight.optLabelsContainOnlyItem.Checked = True
                                   i.TruckScaleOptions.cbTruckScaleMode.SelectedItem = "Receiving"
-                                  i.btnSaveExit.PerformClick()
+                                  ' A tare that is no number is told of and saved as 0.0; the settings after it are saved too.
+                                  i.WeighedItemOptions.txtTare.Text = "abc"
+                                  WhileEachShown(Of Form)(Sub(box)
+                                                              If box.Modal AndAlso TypeOf box IsNot frmSetupInterview Then box.DialogResult = DialogResult.OK
+                                                          End Sub, Sub() i.btnSaveExit.PerformClick())
                                   Assert.False(i.Visible)
                               End Sub)
+            ' Each stop bits entry offered is one that a serial port takes.
+            Assert.NotEmpty(stopBits)
+            For Each entry As String In stopBits
+                Dim port As New IO.Ports.SerialPort With {.StopBits = CType([Enum].Parse(GetType(IO.Ports.StopBits), entry), IO.Ports.StopBits)}
+            Next
+            Assert.Equal("0.0", getAppSetting("GlobalTare"))
             Assert.Equal("True", getAppSetting("UseQuantityDiscounts"))
             Assert.Equal("Upper", getAppSetting("QtyDiscAction"))
             Assert.Equal("kg", getAppSetting("ScaleUOM"))
@@ -111,6 +130,9 @@ Public Class SetupJobTests
                                   found.Selected = True
                                   tares.cmdEditSelectedTare.PerformClick()
                                   Assert.Equal("14250.5", tares.txtTareValue.Text)
+                                  ' The page stays in its Edit mode: a row clicked now is edited, not handed off.
+                                  GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tares.DataGridView1, {New DataGridViewCellEventArgs(0, 0)})
+                                  Assert.True(tares.Visible)
 
                                   ' The deletion is confirmed in a message box (a form of this process under Mono).
                                   WhileEachShown(Of Form)(Sub(f)

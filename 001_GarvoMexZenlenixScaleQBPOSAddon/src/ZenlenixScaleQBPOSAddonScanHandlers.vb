@@ -209,6 +209,12 @@ Public Class ZenlenixScaleVoucherScanHandler
                 Return scan
             End If
         End If
+        ' With no voucher cached there is nothing to add the misc item to, so nothing is queued
+        ' that a later, unrelated change would pair with.
+        If parsedInfo.itemUPC = "00000" AndAlso APP_Globals.CachedVoucherEntity Is Nothing Then
+            APP_Common.WriteLog("ZenlenixScaleVoucherScanHandler.HandleScan() --- CachedVoucherEntity Is Null, Unable to add Misc Item", APP_Common.POSLoggerSeverity.Error)
+            Return String.Empty
+        End If
         ' Queued before the misc item is added, so that change is the one paired with this
         ' scan.
         _whenScanHandled.OnNext(parsedInfo)

@@ -66,7 +66,9 @@ Module APP_Common
 
             ' The image is drawn 2 pixels smaller than the bitmap, which leaves an empty edge on
             ' the right and bottom.
-            Graphics.FromImage(result).DrawImage(src, 0, 0, result.Width - 2, result.Height - 2)
+            Using canvas As Graphics = Graphics.FromImage(result)
+                canvas.DrawImage(src, 0, 0, result.Width - 2, result.Height - 2)
+            End Using
         Catch ex As Exception
             result = Nothing
         End Try
@@ -354,7 +356,7 @@ Module APP_Common
 
             scmd2.ExecuteNonQuery()
             scmd2.Dispose()
-            scs.Clone()
+            scs.Close()
             scs.Dispose()
 
         Catch ex As Exception
@@ -494,13 +496,17 @@ Module APP_Common
         Dim TareInfo As New StoredTareInfo
 
         Try
+            Dim scs As New SQLiteConnection
+            Dim getTrucksCmd As SQLiteCommand = Nothing
+            Dim reader As SQLiteDataReader = Nothing
             Try
-                Dim scs As New SQLiteConnection
                 scs.ConnectionString = "Data Source=" & DBPath
                 scs.Open()
 
                 '--------Truck Tares---------
-                Dim selectSQL As String = "SELECT Trucks.UID, Trucks.Name, Trucks.LicensePlate, Trucks.CustomerListID, Trucks.AllowAutoUpdate, TruckTares.TareValue, TruckTares.DteRecorded FROM Trucks "
+                ' MAX picks the newest tare row of each truck, and SQLite takes TareValue from
+                ' that same row.
+                Dim selectSQL As String = "SELECT Trucks.UID, Trucks.Name, Trucks.LicensePlate, Trucks.CustomerListID, Trucks.AllowAutoUpdate, TruckTares.TareValue, MAX(TruckTares.DteRecorded) AS DteRecorded FROM Trucks "
                 selectSQL &= "LEFT JOIN TruckTares "
                 selectSQL &= "ON Trucks.UID = TruckTares.TrucksUID "
                 selectSQL &= "WHERE Trucks.LicensePlate = @LicensePlate "
@@ -509,10 +515,10 @@ Module APP_Common
                 ' read wins.
                 selectSQL &= "GROUP BY Trucks.UID ORDER BY TruckTares.DteRecorded, Trucks.LicensePlate COLLATE NOCASE"
 
-                Dim getTrucksCmd As SQLiteCommand = scs.CreateCommand
+                getTrucksCmd = scs.CreateCommand
                 getTrucksCmd.CommandText = selectSQL
                 getTrucksCmd.Parameters.AddWithValue("@LicensePlate", TruckID)
-                Dim reader As SQLiteDataReader = getTrucksCmd.ExecuteReader
+                reader = getTrucksCmd.ExecuteReader
                 ' The result is cleared first, so an unmatched plate returns UID 0.
                 TareInfo.Clear()
 
@@ -534,6 +540,7 @@ Module APP_Common
                     End While
                 End If
 
+                reader.Close()
                 getTrucksCmd.Dispose()
                 scs.Close()
 
@@ -541,6 +548,11 @@ Module APP_Common
             Catch ex As Exception
                 WriteErrorLog(Now.ToString & " --- frmPromptTare.Load() --- " & ex.Message)
 
+            Finally
+                ' Released on the error path too, for example a truck with no tare (NULL).
+                If reader IsNot Nothing Then reader.Close()
+                If getTrucksCmd IsNot Nothing Then getTrucksCmd.Dispose()
+                scs.Dispose()
             End Try
 
             Return TareInfo
@@ -1099,7 +1111,8 @@ Module APP_Common
                     Dim commentsSectionBegin As Integer = InStr(currentComments, "/*")
                     Dim commentsSectionEnd As Integer = InStr(currentComments, "*/")
 
-                    If commentsSectionBegin <> 0 Or commentsSectionEnd <> 0 Then
+                    ' Only a whole block, its opening marker before its closing one, is cut out.
+                    If commentsSectionBegin <> 0 And commentsSectionEnd > commentsSectionBegin Then
                         currentComments = Mid(currentComments, 1, commentsSectionBegin - 1) & Mid(currentComments, commentsSectionEnd + 2)
                     End If
 
@@ -1562,6 +1575,9 @@ Module APP_Common
                                 ' which stops parsing.
                                 Return Nothing
                         End Select
+                    Else
+                        ' No unit digit after 32 (a separator or a marker): parsing stops here too.
+                        Return Nothing
                     End If
                 Case Else
                     ' Unknown identifiers are treated as variable length ending at Chr(29). They

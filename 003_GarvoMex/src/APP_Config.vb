@@ -171,9 +171,10 @@ Module APP_Config
     ''' leaves the file untouched.
     ''' </summary>
     Public Function TestDatabaseConnection(ByVal LocalDataBaseLoc As String, LocalDataBaseDir As String) As Boolean
+        Dim command As SQLiteCommand = New SQLiteCommand()
+        Dim db As SQLiteConnection = New SQLiteConnection()
+        Dim r As SQLiteDataReader = Nothing
         Try
-            Dim command As SQLiteCommand = New SQLiteCommand()
-            Dim db As SQLiteConnection = New SQLiteConnection()
             Dim BadTable As Boolean ' initialize as False
 
             db.ConnectionString = "Data Source=" & LocalDataBaseLoc
@@ -182,7 +183,7 @@ Module APP_Config
             command.CommandType = CommandType.Text
             ' Only the first row is read; CreateDatabase writes exactly one.
             command.CommandText = "SELECT Version FROM Schema_Version;"
-            Dim r As SQLiteDataReader = command.ExecuteReader()
+            r = command.ExecuteReader()
 
             If r.HasRows Then
                 If r.Read() Then
@@ -208,6 +209,10 @@ Module APP_Config
             Return True
         Catch ex As Exception
             WriteErrorLog(Now.ToString & " --- App_Config.TestDatabaseConnection() ---  Test Of database Failed- Attempt to create database." & ex.Message)
+            ' The file is let go before it is moved aside.
+            If r IsNot Nothing Then r.Close()
+            command.Dispose()
+            db.Dispose()
             ' In this path the result is that of CreateDatabase; the outcome of copying the old
             ' rows is not returned.
             Try
@@ -216,7 +221,7 @@ Module APP_Config
                 UpdateDatabase(LocalDataBaseLoc, LocalDataBaseDir)
                 Return res
             Catch ex2 As Exception
-                WriteErrorLog(Now.ToString & " --- App_Config.TestDatabaseConnection(2) --- Attempt to create database Failed - " & ex.Message)
+                WriteErrorLog(Now.ToString & " --- App_Config.TestDatabaseConnection(2) --- Attempt to create database Failed - " & ex2.Message)
                 Return False
             End Try
 
@@ -244,14 +249,14 @@ Module APP_Config
     ''' the same names. A failed SELECT on a backup table ends the whole copy and returns False.
     ''' </summary>
     Public Function UpdateDatabase(ByVal LocalDataBaseLoc As String, ByVal configDirPath As String) As Boolean
+        Dim db As SQLiteConnection = New SQLiteConnection()
+        Dim command As SQLiteCommand = New SQLiteCommand()
         Try
             'Open the new database
-            Dim db As SQLiteConnection = New SQLiteConnection()
             db.ConnectionString = "Data Source=" & LocalDataBaseLoc
             db.Open()
 
             'Setup a connection back to the OLD database file.
-            Dim command As SQLiteCommand = New SQLiteCommand()
             command.Connection = db
             command.CommandType = CommandType.Text
             Try
@@ -330,6 +335,8 @@ Module APP_Config
             Return True
         Catch ex As Exception
             WriteLog(" ---App_Config.UpdateDatabase() --- " & ex.Message, POSLoggerSeverity.Info)
+            command.Dispose()
+            db.Dispose()
             Return False
         End Try
     End Function
@@ -536,9 +543,10 @@ Module APP_Config
     ''' overwritten.
     ''' </summary>
     Private Sub CreateConfigFile(ByVal configFilepath As String)
+        Dim writer As XmlTextWriter = Nothing
         Try
             'Build a config file that mirrors Contracts.Hardware.Scale settings
-            Dim writer As XmlTextWriter = New XmlTextWriter(configFilepath, Nothing)
+            writer = New XmlTextWriter(configFilepath, Nothing)
             writer.Formatting = Formatting.Indented
             writer.WriteStartDocument()
             writer.WriteStartElement("ApplicationConfiguration")
@@ -555,7 +563,9 @@ Module APP_Config
 
             writer.Close()
         Catch ex As Exception
-
+            ' The file is let go and the failure goes on to ValidateAppConfig, which reports it.
+            If writer IsNot Nothing Then writer.Close()
+            Throw
         End Try
     End Sub
 

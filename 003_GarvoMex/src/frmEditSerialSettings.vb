@@ -102,8 +102,8 @@ Public Class frmEditSerialSettings
                 .Items.Add("9600")
                 .Items.Add("14400")
                 .Items.Add("28800")
-                .Items.Add("36000")
-                .Items.Add("115000")
+                .Items.Add("38400")
+                .Items.Add("115200")
             End With
 
             With cbDataBits
@@ -125,10 +125,10 @@ Public Class frmEditSerialSettings
                 .Items.Add("Space")
             End With
 
-            ' Item names must match System.IO.Ports.StopBits names, for the same reason.
+            ' Item names must match System.IO.Ports.StopBits names, for the same reason. None is not
+            ' offered: a serial port does not take it.
             With cbStopBits
                 .Items.Clear()
-                .Items.Add("None")
                 .Items.Add("One")
                 .Items.Add("Two")
                 .Items.Add("OnePointFive")

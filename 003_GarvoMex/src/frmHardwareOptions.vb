@@ -54,7 +54,8 @@ Public Class frmHardwareOptions
         Try
 
             If CBool(getAppSetting("EnableScale")) = True Then
-                tmrShowScaleWindow = New Timer
+                ' One timer, made on the first load and started again on the next.
+                If tmrShowScaleWindow Is Nothing Then tmrShowScaleWindow = New Timer
                 tmrShowScaleWindow.Interval = 750
                 tmrShowScaleWindow.Enabled = True
             Else
@@ -137,6 +138,7 @@ Public Class frmHardwareOptions
         Try
             EditSerialSettings = New frmEditSerialSettings
             EditSerialSettings.ShowDialog()
+            EditSerialSettings.Dispose()
             ' Settings are re-read after the dialog closes so the labels and selections match the
             ' stored values.
             LoadSettings()

@@ -62,19 +62,20 @@ Public Class frmPromptDisplay
             'build the XmlSerializer
             Dim mySerializer As New XmlSerializer(Suggestions.GetType)
 
-            ' To read the file, create a StreamReader object.
-            Dim myReader As New StreamReader(File)
+            ' To read the file, create a StreamReader object. Using closes it on an error too.
+            Using myReader As New StreamReader(File)
 
-            ' DTDs are rejected and no external resources are fetched while the file is read.
-            Dim readerSettings As New XmlReaderSettings()
-            readerSettings.DtdProcessing = DtdProcessing.Prohibit
-            readerSettings.XmlResolver = Nothing
+                ' DTDs are rejected and no external resources are fetched while the file is read.
+                Dim readerSettings As New XmlReaderSettings()
+                readerSettings.DtdProcessing = DtdProcessing.Prohibit
+                readerSettings.XmlResolver = Nothing
 
-            ' Deserialize the Suggestions.
-            Suggestions = mySerializer.Deserialize(XmlReader.Create(myReader, readerSettings))
+                ' Deserialize the Suggestions.
+                Suggestions = mySerializer.Deserialize(XmlReader.Create(myReader, readerSettings))
 
-            'Close the file.
-            myReader.Close()
+                'Close the file.
+                myReader.Close()
+            End Using
 
             Return Suggestions
 
@@ -164,6 +165,8 @@ Public Class frmPromptDisplay
 
                     Dim ColonPosition As Integer = searchStr.IndexOf(":", ctr)
                     Dim EndPosition As Integer = searchStr.IndexOf(">", ctr)
+                    ' A colon past this tag's ">" belongs to a later tag.
+                    If ColonPosition > EndPosition Then ColonPosition = -1
 
                     'override Required flag if the entry contains REQUIRED substring
                     If ColonPosition > -1 AndAlso searchStr.Substring(ctr, EndPosition - ctr).Contains("required") Then
@@ -176,7 +179,7 @@ Public Class frmPromptDisplay
                         ' Otherwise the text runs to ">" with one trailing colon dropped:
                         ' "<prompt:Lot:>" gives "Lot".
                         PopUpPrompt.PromptText = InStr.Substring(ctr, EndPosition - ctr)
-                        If PopUpPrompt.PromptText.Substring(PopUpPrompt.PromptText.Length - 1) = ":" Then PopUpPrompt.PromptText = PopUpPrompt.PromptText.Substring(0, PopUpPrompt.PromptText.Length - 1)
+                        If PopUpPrompt.PromptText.EndsWith(":") Then PopUpPrompt.PromptText = PopUpPrompt.PromptText.Substring(0, PopUpPrompt.PromptText.Length - 1)
                     End If
 
                     'check for null value

@@ -96,11 +96,12 @@ Public Class frmPromptTare
 
     Private Sub frmPromptTare_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-
+        Dim conn As New SQLiteConnection
+        Dim cmd As SQLiteCommand = Nothing
+        Dim dr As SQLiteDataReader = Nothing
         Try
 
             Dim AppPath As String = APP_Config.getAppSetting("DBPath")
-            Dim conn As New SQLiteConnection
             conn.ConnectionString = "Data Source=" & AppPath
             conn.Open()
 
@@ -114,10 +115,10 @@ Public Class frmPromptTare
             sb.Append("WHERE (Trucks.CustomerListID = @CustomerListID OR Trucks.CustomerListID = 0) ")
             sb.Append("GROUP BY UID ORDER BY LicensePlate COLLATE NOCASE ")
 
-            Dim cmd As SQLiteCommand = conn.CreateCommand()
+            cmd = conn.CreateCommand()
             cmd.CommandText = sb.ToString()
             cmd.Parameters.AddWithValue("@CustomerListID", _SelectedCustomerListID)
-            Dim dr As SQLiteDataReader = cmd.ExecuteReader()
+            dr = cmd.ExecuteReader()
             ' Clearing stops a repeated Load from duplicating entries.
             Me.cmbTareValues.Items.Clear()
             If dr.HasRows Then
@@ -127,6 +128,7 @@ Public Class frmPromptTare
                     Me.cmbTareValues.Items.Add(New DataItem(dr("Name") & " - " & dr("LicensePlate") & " - " & IsNull(dr("TareValue"), "0.0"), IsNull(dr("TareValue"), "0.0"), CType(dr("UID"), Long), CType(dr("LicensePlate"), String)))
                 End While
             End If
+            dr.Close()
             cmd.Dispose()
             conn.Close()
 
@@ -134,6 +136,10 @@ Public Class frmPromptTare
             ' On failure the dialog still opens with whatever rows were added. Only typed entry
             ' remains.
             WriteErrorLog(Now.ToString & " --- frmPromptTare.Load() --- " & ex.Message)
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            conn.Dispose()
         End Try
 
     End Sub
@@ -175,9 +181,11 @@ Public Class frmPromptTare
             If cmbTareValues.SelectedItem Is Nothing Then
                 Try
                     Dim SelVal As String = cmbTareValues.Text
-                    ' Non-numeric text leaves TareValue unchanged, and the form still hides below.
+                    ' Non-numeric text is not taken: the dialog stays open for the operator to
+                    ' correct it. An empty box leaves TareValue unchanged and the form hides below.
                     ' The typed path never sets UID, UniqueLookLookUp or TareDescription, so those
                     ' keep earlier values.
+                    If SelVal <> String.Empty AndAlso Not IsNumeric(SelVal) Then Exit Sub
                     If IsNumeric(SelVal) Then
                         'if the value has a decimal take it as needed
                         If InStr(SelVal, ".") > 0 Then
@@ -221,7 +229,7 @@ Public Class frmPromptTare
                     WriteErrorLog(Now.ToString & " --- frmPromptTare.btnUseTare.Click(Unknown Object Type) --- ")
                 End If
             End If
-            ' This runs for rejected input too, and it hides rather than closes.
+            ' This hides rather than closes.
             Me.Hide()
         Catch ex As Exception
             WriteErrorLog(Now.ToString & " --- frmPromptTare.btnUseTare.Click() --- " & ex.Message)

@@ -12,18 +12,18 @@ Public Class frmRandomWeight
 
     End Sub
     ''' <summary>
-    ''' Reads every setting into its control. Boolean settings are converted from the stored text,
-    ''' so a value other than "True" or "False" throws. The Catch then logs it, and every control
-    ''' after that point keeps its designer default.
+    ''' Reads every setting into its control. A Boolean setting is checked only when its stored text
+    ''' is "True", as SaveSettings writes it; an empty or missing one reads as unchecked, and the
+    ''' controls after it still get their stored values.
     ''' </summary>
     Private Sub LoadSettings()
         Try
-            Me.ckEnableRandomWeightFeatures.Checked = getAppSetting("EnableRandomWeight")
-            Me.chkUseExpandedTotalPrice.Checked = getAppSetting("UseExpandedTotalPrice")
-            Me.chkUseExpandedTotalPriceItemSKU.Checked = getAppSetting("UseExpandedTotalPriceItemSKU")
-            Me.chkLookupMatchingUPC.Checked = getAppSetting("LookupMatchingUPC")
+            Me.ckEnableRandomWeightFeatures.Checked = (getAppSetting("EnableRandomWeight") = "True")
+            Me.chkUseExpandedTotalPrice.Checked = (getAppSetting("UseExpandedTotalPrice") = "True")
+            Me.chkUseExpandedTotalPriceItemSKU.Checked = (getAppSetting("UseExpandedTotalPriceItemSKU") = "True")
+            Me.chkLookupMatchingUPC.Checked = (getAppSetting("LookupMatchingUPC") = "True")
 
-            Me.chkEnableCustomLotTracking.Checked = getAppSetting("EnableCustomLotTrackingFormat")
+            Me.chkEnableCustomLotTracking.Checked = (getAppSetting("EnableCustomLotTrackingFormat") = "True")
 
             ' TagsContainWeight holds one of three strings: "False" means labels carry price,
             ' "True" means weight, "None" means only the item. Any other value leaves no option
@@ -36,10 +36,10 @@ Public Class frmRandomWeight
                 Me.optLabelsContainOnlyItem.Checked = True
             End If
 
-            Me.ckReverseQtyCalc.Checked = getAppSetting("UseReverseQtyCalc")
-            Me.ckUsePriceEnforcement.Checked = getAppSetting("UsePriceEnforcement")
-            Me.chkLabelsIncludeTax.Checked = getAppSetting("TagsIncludeTax")
-            Me.chkWeightLabels3Decimal.Checked = getAppSetting("ThreeDecimalPlaceRandomWeight")
+            Me.ckReverseQtyCalc.Checked = (getAppSetting("UseReverseQtyCalc") = "True")
+            Me.ckUsePriceEnforcement.Checked = (getAppSetting("UsePriceEnforcement") = "True")
+            Me.chkLabelsIncludeTax.Checked = (getAppSetting("TagsIncludeTax") = "True")
+            Me.chkWeightLabels3Decimal.Checked = (getAppSetting("ThreeDecimalPlaceRandomWeight") = "True")
 
             ' Uses the same three strings as TagsContainWeight, stored separately for vouchers.
             If getAppSetting("VoucherTagsContainWeight") = "False" Then
@@ -50,10 +50,10 @@ Public Class frmRandomWeight
                 Me.optVoucherLabelsContainOnlyItem.Checked = True
             End If
 
-            Me.ckVoucherReverseQtyCalc.Checked = getAppSetting("VoucherUseReverseQtyCalc")
-            Me.ckVoucherUsePriceEnforcement.Checked = getAppSetting("VoucherUsePriceEnforcement")
-            Me.chkVoucherLabelsIncludeTax.Checked = getAppSetting("VoucherTagsIncludeTax")
-            Me.chkVoucherWeightLabels3Decimal.Checked = getAppSetting("VoucherThreeDecimalPlaceRandomWeight")
+            Me.ckVoucherReverseQtyCalc.Checked = (getAppSetting("VoucherUseReverseQtyCalc") = "True")
+            Me.ckVoucherUsePriceEnforcement.Checked = (getAppSetting("VoucherUsePriceEnforcement") = "True")
+            Me.chkVoucherLabelsIncludeTax.Checked = (getAppSetting("VoucherTagsIncludeTax") = "True")
+            Me.chkVoucherWeightLabels3Decimal.Checked = (getAppSetting("VoucherThreeDecimalPlaceRandomWeight") = "True")
         Catch ex As Exception
             WriteLog("IntegratedScale.frmRandomWeight.LoadSettings() " & ex.Message, POSLoggerSeverity.Error)
         End Try

@@ -108,8 +108,8 @@ Public Class frmStoredTares
     End Sub
 
     Private Sub SearchForTare(searchText As String, Optional inPreSelectTare As String = "")
+        Dim sqlConnection1 As SQLite.SQLiteConnection = Nothing
         Try
-            Dim sqlConnection1 As SQLite.SQLiteConnection
             Dim sqlQuery As New Text.StringBuilder
             Dim DBPath As String = getAppSetting("DBPath")
             Dim TareSortOrder As String = getAppSetting("TareSortOrder")
@@ -163,6 +163,7 @@ Public Class frmStoredTares
 
         Catch ex As Exception
             WriteErrorLog(Now.ToString & " --- frmSelectTruck.Load() --- " & ex.Message)
+            If sqlConnection1 IsNot Nothing Then sqlConnection1.Dispose()
         End Try
     End Sub
 
@@ -419,15 +420,16 @@ Public Class frmStoredTares
     ''' </summary>
     Private Function SaveTareValue(TareName As String, TareDescription As String, AllowUpdates As Boolean, _
                                    TareValueToSave As String, ByRef TareUniqueID As String, DontAttachToCustome As Boolean) As Boolean
+        Dim sqlConnection1 As SQLite.SQLiteConnection = Nothing
+        Dim sqlcommand1 As SQLite.SQLiteCommand = Nothing
         Try
-            Dim sqlConnection1 As SQLite.SQLiteConnection
             Dim DBPath As String = getAppSetting("DBPath")
             sqlConnection1 = New SQLite.SQLiteConnection()
             sqlConnection1.ConnectionString = "Data Source=" + DBPath
             sqlConnection1.Open()
 
             Dim sqlQuery As String
-            Dim sqlcommand1 As SQLite.SQLiteCommand = sqlConnection1.CreateCommand
+            sqlcommand1 = sqlConnection1.CreateCommand
 
             If TareUniqueID = "-1" Then 'Make a new truck
                 sqlQuery = "SELECT COUNT(UID) FROM Trucks WHERE LicensePlate = @LicensePlate"
@@ -519,6 +521,8 @@ Public Class frmStoredTares
             Return True
         Catch ex As Exception
             WriteErrorLog(Now.ToString & " --- QBPOSAddon.frmStoredTares.SaveTareValue() --- " & ex.Message)
+            If sqlcommand1 IsNot Nothing Then sqlcommand1.Dispose()
+            If sqlConnection1 IsNot Nothing Then sqlConnection1.Dispose()
             Return False
         End Try
     End Function
@@ -534,6 +538,7 @@ Public Class frmStoredTares
                 Threading.Thread.Sleep(200) 'Slow down the spinning
                 Application.DoEvents()
             Loop
+            gWeightObject = ScaleManagment.ReadSharedScaleWeight(True, CInt(getAppSetting("StableWeightTimeout")))
             txtTareValue.Text = gWeightObject.ToString
         Catch ex As Exception
             WriteErrorLog(Now.ToString & " --- QBPOSAddon.frmEditTruck.cmdSetTare_Click() --- " & ex.Message)
@@ -564,10 +569,11 @@ Public Class frmStoredTares
 
     Private Sub cmdEditSelectedTare_Click(sender As System.Object, e As System.EventArgs) Handles cmdEditSelectedTare.Click
         ' Switching to Edit makes SelectChosenTare fill the edit group instead of handing the tare
-        ' off. Afterwards the mode is always "Select", even if the form opened as "SelectAdd".
+        ' off. Afterwards the form is back in the mode it was in.
+        Dim OpenedMode As String = FormMode
         FormMode = "Edit"
         SelectChosenTare()
-        FormMode = "Select"
+        FormMode = OpenedMode
     End Sub
 
     Private Sub cmdDeleteTare_Click(sender As System.Object, e As System.EventArgs) Handles cmdDeleteTare.Click

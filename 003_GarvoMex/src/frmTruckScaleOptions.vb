@@ -12,19 +12,20 @@ Public Class frmTruckScaleOptions
     End Sub
 
     ''' <summary>
-    ''' Reads every setting into its control. A Boolean setting that is not "True" or "False" throws;
-    ''' the Catch logs it and the later controls keep their designer defaults.
+    ''' Reads every setting into its control. A Boolean setting is checked only when its stored text
+    ''' is "True", and an empty number reads as 0, so one empty setting leaves the later controls
+    ''' their stored values.
     ''' </summary>
     Private Sub LoadSettings()
         Try
-            Me.ckAllowScrapFunctions.Checked = getAppSetting("AllowScrapFunctions")
+            Me.ckAllowScrapFunctions.Checked = (getAppSetting("AllowScrapFunctions") = "True")
             Me.txtScrapItemNumberField.Text = getAppSetting("ScrapItemNumberField")
             Me.txtSurchargeSearchText.Text = getAppSetting("SurchargeSearchText")
             Me.txtSurchargePercentFieldName.Text = getAppSetting("SurchargePercentFieldName")
             Me.cbTruckScaleMode.SelectedItem = getAppSetting("TruckScaleMode")
-            Me.nudDaysTillTareExpires.Value = CDec(getAppSetting("DaysTillTareExpires"))
-            Me.ckEnableOriginDestination.Checked = getAppSetting("EnableOriginDestination")
-            Me.nudSoConversionDelay.Value = CDec(getAppSetting("SoConversionDelay"))
+            Me.nudDaysTillTareExpires.Value = CDec(Val(getAppSetting("DaysTillTareExpires")))
+            Me.ckEnableOriginDestination.Checked = (getAppSetting("EnableOriginDestination") = "True")
+            Me.nudSoConversionDelay.Value = CDec(Val(getAppSetting("SoConversionDelay")))
         Catch ex As Exception
             WriteLog("IntegratedScale.frmTruckScaleOptions.LoadSettings() " & ex.Message, POSLoggerSeverity.Error)
         End Try

@@ -51,16 +51,16 @@ Public Class frmWeighedItemOptions
 
             txtDecimalPlaces.Text = APP_Config.getAppSetting("DecimalPlaces")
 
-            ' An exception on any line in this block ends loading. Controls after it keep their
-            ' designer defaults.
-            ckEnableIntegratedScale.Checked = APP_Config.getAppSetting("EnableScale")
-            ckPromptTare.Checked = APP_Config.getAppSetting("PromptForTare")
-            ckAllowManualTare.Checked = APP_Config.getAppSetting("AllowManualTares")
-            ckQuantityDiscount.Checked = APP_Config.getAppSetting("UseQuantityDiscounts")
-            chkRecordTareInDesc.Checked = APP_Config.getAppSetting("RecordTareInDesc")
-            chkAssumeDecimal.Checked = APP_Config.getAppSetting("AssumeDecimal")
+            ' A Boolean setting is checked only when its stored text is "True"; an empty one reads
+            ' as unchecked, so loading goes on.
+            ckEnableIntegratedScale.Checked = (APP_Config.getAppSetting("EnableScale") = "True")
+            ckPromptTare.Checked = (APP_Config.getAppSetting("PromptForTare") = "True")
+            ckAllowManualTare.Checked = (APP_Config.getAppSetting("AllowManualTares") = "True")
+            ckQuantityDiscount.Checked = (APP_Config.getAppSetting("UseQuantityDiscounts") = "True")
+            chkRecordTareInDesc.Checked = (APP_Config.getAppSetting("RecordTareInDesc") = "True")
+            chkAssumeDecimal.Checked = (APP_Config.getAppSetting("AssumeDecimal") = "True")
             txtAssumeDecimalLocation.Text = APP_Config.getAppSetting("AssumeDecimalLocation")
-            chkEnableDiscoScaleMode.Checked = APP_Config.getAppSetting("EnableDiscoScaleMode")
+            chkEnableDiscoScaleMode.Checked = (APP_Config.getAppSetting("EnableDiscoScaleMode") = "True")
 
             cbAction.Items.Clear()
             cbAction.Items.Add("Prompt for Action")
@@ -88,13 +88,17 @@ Public Class frmWeighedItemOptions
             ' Runs before any setting is written. On failure the user sees the message box and "2"
             ' is stored. IsNumeric accepts fractions, so "2.6" passes as 3 because CInt rounds.
             If ValidateDecimalPlaces() = False Then txtDecimalPlaces.Text = "2"
+            ' The same for the tare, so that CDec below does not stop the save part way: text that
+            ' is no number is stored as "0.0", as LoadSettings shows such a stored tare.
+            If IsNumeric(txtTare.Text) = False Then
+                MsgBox("Tare must be a number")
+                txtTare.Text = "0.0"
+            End If
 
             APP_Config.setAppSetting("EnableScale", CStr(ckEnableIntegratedScale.Checked))
             APP_Config.setAppSetting("ScaleSearchField", ConvertSearchTermToQBField(cbSearchField.SelectedItem))
             APP_Config.setAppSetting("ScaleSearchText", txtSearchText.Text)
             APP_Config.setAppSetting("ScaleUoMValue", ConvertUOMToQBField(CStr(cbUOM.SelectedItem)))
-            ' CDec throws on non-numeric text. The Catch then skips every setting below this line,
-            ' while the settings above it are already written.
             APP_Config.setAppSetting("GlobalTare", CDec(txtTare.Text))
             APP_Config.setAppSetting("DecimalPlaces", CInt(txtDecimalPlaces.Text))
             APP_Config.setAppSetting("UseQuantityDiscounts", ckQuantityDiscount.Checked.ToString())

@@ -108,8 +108,8 @@ Namespace AbilityScaleQBPOSAddon
         End Sub
 
         ''' <summary>
-        ''' Subscriptions, the timer and the scale handlers are released only under the same license
-        ''' and EnableScale conditions that the constructor checked.
+        ''' Subscriptions, the timer and the scale handlers are released under the same license,
+        ''' EnableRandomWeight and EnableScale conditions that the constructor checked.
         ''' </summary>
         Public Sub Dispose() Implements IDisposable.Dispose
             RWCurrent -= 1
@@ -118,10 +118,11 @@ Namespace AbilityScaleQBPOSAddon
             ' An exception at any step skips the remaining cleanup and is only logged.
             Try
                 If IntegratedScaleLicenseIsValid Then
+                    ' Made under EnableRandomWeight as well as under EnableScale.
+                    If _WhenSalesReceiptChanged IsNot Nothing Then _WhenSalesReceiptChanged.Dispose()
                     If getAppSetting("EnableScale") Then
 
 
-                        _WhenSalesReceiptChanged.Dispose()
                         _WhenTenderChanged.Dispose()
 
                         tmrShowScaleWindow.Enabled = False
@@ -470,9 +471,12 @@ Namespace AbilityScaleQBPOSAddon
                                                                                             SODelayThreadExists = False
                                                                                         End Sub)
                                     OriginDestinationThread.Start()
+                                    ' Waits for the thread to end, pumping messages so that the
+                                    ' prompt it invokes on this thread's dispatcher can run.
                                     Do
                                         System.Threading.Thread.Sleep(100)
-                                    Loop Until OriginDestinationThread.ThreadState <> System.Threading.ThreadState.Running
+                                        Application.DoEvents()
+                                    Loop While OriginDestinationThread.IsAlive
                                 End If
                             Else
                                 ' Without origin/destination prompting, weighing is always
@@ -594,6 +598,7 @@ Namespace AbilityScaleQBPOSAddon
                                                     ' line's Qty is already 0.
                                                     If CType(csri.SelectedItem, IPOSDataReader).GetFieldValue(Of Double)("Qty") Then
                                                         csri.SelectedItem.SetFieldValue(Of Double)("Qty", Nothing)
+                                                        _gReceiptWorkerIsRunning = False
                                                         Exit Sub
                                                     End If
 

@@ -61,8 +61,14 @@ Public Class AbilityScaleVoucherScanHandler
         End If
 
 
-        ' Emitted for every decoded scan, including 00000, and before AddItem. This way the next
-        ' voucher change is paired with Data.
+        ' With no voucher cached there is nothing to add the misc item to, so nothing is queued
+        ' that a later, unrelated change would pair with.
+        If Data.itemUPC = "00000" AndAlso APP_Globals.CachedVoucherEntity Is Nothing Then
+            APP_Common.WriteLog("AbilityScaleVoucherScanHandler.HandleScan() --- CachedVoucherEntity Is Null, Unable to add Misc Item", APP_Common.POSLoggerSeverity.Error)
+            Return String.Empty
+        End If
+        ' Emitted for every other decoded scan, including 00000, and before AddItem. This way the
+        ' next voucher change is paired with Data.
         _whenScanHandled.OnNext(Data)
 
         If Data.itemUPC = "00000" Then

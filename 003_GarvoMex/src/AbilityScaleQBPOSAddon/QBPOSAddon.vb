@@ -287,7 +287,8 @@ Public Class AbilityScaleScrapSelectTruckAndItem
                     Dim tmpComment As String = CachedReceiptEntity.GetFieldString("Comments")
                     Dim tmpCommentStartPos As Integer = InStr(tmpComment, "/*", CompareMethod.Binary)
                     Dim tmpCommentEndPos As Integer = InStr(tmpComment, "*/", CompareMethod.Binary)
-                    If tmpCommentStartPos <> 0 Or tmpCommentEndPos <> 0 Then tmpComment = Mid(tmpComment, 1, tmpCommentStartPos - 1) & Mid(tmpComment, tmpCommentEndPos + 2)
+                    ' Only a whole block, its opening marker before its closing one, is cut out.
+                    If tmpCommentStartPos <> 0 And tmpCommentEndPos > tmpCommentStartPos Then tmpComment = Mid(tmpComment, 1, tmpCommentStartPos - 1) & Mid(tmpComment, tmpCommentEndPos + 2)
                     ' In "Mixed" mode _gTruckScaleMode keeps whatever value it already holds; any
                     ' other setting overwrites it.
                     If Not CStr(getAppSetting("TruckScaleMode")) = "Mixed" Then _gTruckScaleMode = getAppSetting("TruckScaleMode")
