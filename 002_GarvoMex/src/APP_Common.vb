@@ -100,8 +100,9 @@ Module APP_Common
             ' Bitmap takes width first, although this method takes height first. The image is
             ' drawn 2 pixels short, so the right and bottom edges stay empty.
             Dim brandnew As New System.Drawing.Bitmap(width, height)
-            Dim g As Drawing.Graphics = Drawing.Graphics.FromImage(brandnew)
-            g.DrawImage(src, 0, 0, brandnew.Width - 2, brandnew.Height - 2)
+            Using g As Drawing.Graphics = Drawing.Graphics.FromImage(brandnew)
+                g.DrawImage(src, 0, 0, brandnew.Width - 2, brandnew.Height - 2)
+            End Using
             Return brandnew
         Catch ex As Exception
             Return Nothing
@@ -348,7 +349,7 @@ Module APP_Common
 
             cmd.ExecuteNonQuery()
             cmd.Dispose()
-            dbConnection.Clone()
+            dbConnection.Close()
             dbConnection.Dispose()
         Catch ex As Exception
             WriteErrorLog(" --- QBPOSAddon.EditReceiptState.LogTruckScaleLineItem() --- " & ex.Message)
@@ -478,23 +479,27 @@ Module APP_Common
     Public Function FindTruckTare(ByVal TruckID As String) As StoredTareInfo
         Dim DBPath = APP_Config.getAppSetting("DBPath")
         Dim storedTareInfo As New StoredTareInfo
+        Dim dbConnection As New SQLite.SQLiteConnection
+        Dim countLUM As SQLite.SQLiteCommand = Nothing
+        Dim reader As SQLite.SQLiteDataReader = Nothing
         Try
-            Dim dbConnection As New SQLite.SQLiteConnection
             dbConnection.ConnectionString = "Data Source=" & DBPath
             dbConnection.Open()
 
             '  Try to find the searched for text
             Dim sqlOUT As String
-            sqlOUT = "SELECT Trucks.UID, Trucks.Name, Trucks.LicensePlate, Trucks.CustomerListID, Trucks.AllowAutoUpdate, TruckTares.TareValue, TruckTares.DteRecorded FROM Trucks "
+            ' MAX picks the newest tare row of each truck, and SQLite takes TareValue from that
+            ' same row.
+            sqlOUT = "SELECT Trucks.UID, Trucks.Name, Trucks.LicensePlate, Trucks.CustomerListID, Trucks.AllowAutoUpdate, TruckTares.TareValue, MAX(TruckTares.DteRecorded) AS DteRecorded FROM Trucks "
             sqlOUT &= "LEFT JOIN TruckTares "
             sqlOUT &= "ON Trucks.UID = TruckTares.TrucksUID "
             sqlOUT &= "WHERE Trucks.LicensePlate = @LicensePlate "
             sqlOUT &= "GROUP BY Trucks.UID ORDER BY TruckTares.DteRecorded, Trucks.LicensePlate COLLATE NOCASE"
 
-            Dim countLUM As SQLite.SQLiteCommand = dbConnection.CreateCommand()
+            countLUM = dbConnection.CreateCommand()
             countLUM.CommandText = sqlOUT
             countLUM.Parameters.AddWithValue("@LicensePlate", TruckID)
-            Dim reader As SQLite.SQLiteDataReader = countLUM.ExecuteReader()
+            reader = countLUM.ExecuteReader()
             storedTareInfo.Clear()
             If reader.HasRows Then
                 ' Each row overwrites the previous values, so when several rows come back the last
@@ -516,10 +521,16 @@ Module APP_Common
                     End If
                 Loop
             End If
+            reader.Close()
             countLUM.Dispose()
             dbConnection.Close()
         Catch ex As Exception
             WriteErrorLog(Now.ToString & " --- frmPromptTare.Load() --- " & ex.Message)
+        Finally
+            ' Released on the error path too, for example a truck with no tare (NULL).
+            If reader IsNot Nothing Then reader.Close()
+            If countLUM IsNot Nothing Then countLUM.Dispose()
+            dbConnection.Dispose()
         End Try
 
         Try
@@ -1118,6 +1129,7 @@ Module APP_Common
                 End If
                 Display.CenterByHWND(POShandle, inputForm, False, 0)
                 inputForm.ShowDialog()
+                ScaleWeight = ScaleManagment.ReadSharedScaleWeight(True, CInt(APP_Config.getAppSetting("StableWeightTimeout")))
 
                 ' ------------------ Check the UID of the global var to see if any thing was chosen
                 If gPromptedTareValue.UID = 0 Then
@@ -1131,7 +1143,8 @@ Module APP_Common
                     Dim oldComments As String = APP_Globals.CachedReceiptEntity.GetFieldString(CommentsFieldName) 'This is the Memo field on the receipt "GetFieldString"
                     Dim tmpStartPos As Integer = InStr(oldComments, "/*", CompareMethod.Binary)
                     Dim tmpEndPos As Integer = InStr(oldComments, "*/", CompareMethod.Binary)
-                    If tmpStartPos <> 0 Or tmpEndPos <> 0 Then
+                    ' Only a whole block, its opening marker before its closing one, is cut out.
+                    If tmpStartPos <> 0 And tmpEndPos > tmpStartPos Then
                         oldComments = Mid(oldComments, 1, tmpStartPos - 1) & Mid(oldComments, tmpEndPos + 2)
                     End If
                     ' "Mixed" keeps whatever _gTruckScaleMode already holds. Any other setting
@@ -1526,6 +1539,9 @@ Module APP_Common
                             Return Nothing
 
                         End If
+                    Else
+                        ' No unit digit after 32 (a separator or a marker): parsing ends here too.
+                        Return Nothing
                     End If
                 ' An unknown AI is treated as a two-digit identifier followed by variable-length
                 ' data ending at the next group separator, or at the end of the scan. It is
@@ -1556,15 +1572,17 @@ Module APP_Common
     Public Sub UpdateDocumentQuantities(ByVal DocumentType As APP_Common.QBPOSDocumentType, ByRef data As Tuple(Of ScannedItemInfo, IPOSEntity), ByVal _service As IPOSService, ByVal QtyFieldName As String, ByVal ExtAmountFieldName As String, ByVal AmountFieldName As String, ByVal FieldUsedToCalcQty As String)
         Try
             'Set some things based on what type of initial document/transaction is active.
-            Dim ReverseQtyData As String, PriceEnforcementData As String, TagsIncludeTaxData As String
+            Dim ReverseQtyData As String, PriceEnforcementData As String, TagsIncludeTaxData As String, TagsContainWeightData As String
             If DocumentType = QBPOSDocumentType.SalesReceipt Then
                 ReverseQtyData = "UseReverseQtyCalc"
                 PriceEnforcementData = "UsePriceEnforcement"
                 TagsIncludeTaxData = "TagsIncludeTax"
+                TagsContainWeightData = "TagsContainWeight"
             Else
                 ReverseQtyData = "VoucherUseReverseQtyCalc"
                 PriceEnforcementData = "VoucherUsePriceEnforcement"
                 TagsIncludeTaxData = "VoucherTagsIncludeTax"
+                TagsContainWeightData = "VoucherTagsContainWeight"
             End If
 
             Dim ReceiptItem As IPOSDocumentItems = data.Item2
@@ -1687,11 +1705,11 @@ Module APP_Common
                     ElseIf data.Item1.scanType = ScannedItemInfo.scanInputTypes.Custom_Weight_Date_LotNumber Then
 
                         'Update the item on the receipt
-                        If APP_Config.getAppSetting("TagsContainWeight") = "True" Then  'Tags contain weight
+                        If APP_Config.getAppSetting(TagsContainWeightData) = "True" Then  'Tags contain weight
                             ReceiptItem.SelectedItem.SetFieldValue(Of Double)(QtyFieldName, data.Item1.unitWeight)
                             'Update the Case Size.
                             ReceiptItem.SelectedItem.SetFieldValue(Of Double)("Size", data.Item1.unitWeight)
-                        ElseIf APP_Config.getAppSetting("TagsContainWeight") = "False" Then
+                        ElseIf APP_Config.getAppSetting(TagsContainWeightData) = "False" Then
                             'Calculate the qty based on the total price divided by the unit price.
 
                             Dim newQty As Decimal = Nothing
@@ -1705,7 +1723,7 @@ Module APP_Common
                             'Update the SizeNum on the receipt
                             ReceiptItem.SelectedItem.SetFieldValue(Of Decimal)("Size", newQty)
 
-                        ElseIf APP_Config.getAppSetting("TagsContainWeight") = "None" Then
+                        ElseIf APP_Config.getAppSetting(TagsContainWeightData) = "None" Then
                         End If
                         If CBool(APP_Config.getAppSetting(PriceEnforcementData)) = True Then
                             If CBool(APP_Config.getAppSetting(TagsIncludeTaxData)) = True Then

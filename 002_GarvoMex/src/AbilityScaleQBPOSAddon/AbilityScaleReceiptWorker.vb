@@ -107,8 +107,9 @@ Public Class AbilityScaleReceiptWorker
         Try
 
             If IntegratedScaleLicenseIsValid Then
+                ' Made under EnableRandomWeight as well as under EnableScale.
+                If Me._WhenSalesReceiptChanged IsNot Nothing Then Me._WhenSalesReceiptChanged.Dispose()
                 If getAppSetting("EnableScale") Then
-                    Me._WhenSalesReceiptChanged.Dispose()
                     Me._WhenTenderChanged.Dispose()
 
                     Me.tmrShowScaleWindow.Enabled = False
@@ -431,8 +432,11 @@ Public Class AbilityScaleReceiptWorker
 
                                                                                      End Sub)
                                 ProccessSOConversiontask.Start()
-                                While ProccessSOConversiontask.ThreadState = Threading.ThreadState.Unstarted
+                                ' Waits for the thread to end, pumping messages so that the prompt
+                                ' it invokes on this thread's dispatcher can run.
+                                While ProccessSOConversiontask.IsAlive
                                     Threading.Thread.Sleep(100)
+                                    Application.DoEvents()
                                 End While
                             End If
                         Else
@@ -465,10 +469,13 @@ Public Class AbilityScaleReceiptWorker
                                 End If
 
                                 ' A surcharge line stops here, so it never reaches the truck or
-                                ' weighing branches or the tare clear at the end.
+                                ' weighing branches or the tare clear at the end; the running flag
+                                ' is cleared first.
+                                _gReceiptWorkerIsRunning = False
                                 Exit Sub
                             Catch ex As Exception
                                 WriteErrorLog(" --- QBPOSAddon.EditReceiptState.ReceiptItemCountChanged(Surcharge) --- " & ex.Message)
+                                _gReceiptWorkerIsRunning = False
                                 Exit Sub
                             End Try
                         ElseIf posEntity.GetFieldString("Comments") IsNot Nothing AndAlso posEntity.GetFieldString("Comments").Contains("Truck ID: ") Then

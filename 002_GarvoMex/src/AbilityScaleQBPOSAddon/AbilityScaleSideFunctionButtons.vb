@@ -60,7 +60,8 @@ Namespace AbilityScaleQBPOSAddon
                         Dim existingComments As String = CachedReceiptEntity.GetFieldString("Comments")
                         Dim Start As Integer = InStr(existingComments, "/*")
                         Dim Ending As Integer = InStr(existingComments, "*/")
-                        If Start <> 0 Or Ending <> 0 Then
+                        ' Only a whole block, its opening marker before its closing one, is cut out.
+                        If Start <> 0 And Ending > Start Then
                             existingComments = Mid(existingComments, 1, (Start - 1)) & Mid(existingComments, (Ending + 2))
                         End If
 
