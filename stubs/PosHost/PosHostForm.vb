@@ -216,13 +216,15 @@ Public Class PosHostForm
 
     ''' <summary>
     ''' Under Mono a modal dialog that ends by being hidden (as the add-on's tare dialogs do) leaves
-    ''' every other form disabled; Windows enables them again. So once no modal dialog is showing,
-    ''' the disabled forms of this thread are enabled.
+    ''' every other form disabled, and one that disposes itself (as Edit Serial Settings does) leaves
+    ''' the dialog under it disabled; Windows enables them again. So once no modal dialog is showing,
+    ''' the disabled forms of this thread are enabled; while one is, the topmost (last opened) and
+    ''' the forms it holds are.
     ''' </summary>
     Private Sub EnableFormsAfterHiddenDialogs(sender As Object, e As EventArgs)
         Dim forms As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(x) Not x.InvokeRequired).ToList()
-        If forms.Any(Function(x) x.Modal AndAlso x.Visible) Then Return
-        For Each form As Form In forms.Where(Function(x) Not x.Enabled)
+        Dim topDialog As Form = forms.LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
+        For Each form As Form In forms.Where(Function(x) Not x.Enabled AndAlso (topDialog Is Nothing OrElse x.TopLevelControl Is topDialog))
             form.Enabled = True
         Next
     End Sub
