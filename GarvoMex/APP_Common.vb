@@ -449,23 +449,23 @@ Module APP_Common
     End Sub
 
     Public Function GetCustomerBulkItemItemList(ByVal inCustomerListID As Int64, ByVal _service As IPOSService) As String
-        Dim myP As New Text.StringBuilder
+        Dim request As New Text.StringBuilder
         Dim myBulkItemsDoc As New Xml.XmlDocument
-        myP.Append("<?xml version=""1.0"" encoding=""UTF-8""?><?qbposxml version=""2.0""?>")
-        myP.Append("<QBPOSXML><QBPOSXMLMsgsRq onError = ""stopOnError"">")
-        myP.AppendFormat("<CustomerQueryRq requestID=""{0}"">", 234523)
-        myP.Append("<OwnerID>0</OwnerID>")
-        myP.AppendFormat("<ListID>{0}</ListID>", inCustomerListID)
-        myP.Append("<IncludeRetElement>CompanyName</IncludeRetElement>")
-        myP.Append("<IncludeRetElement>FullName</IncludeRetElement>")
-        myP.Append("<IncludeRetElement>ListID</IncludeRetElement>")
-        myP.Append("<IncludeRetElement>CustomerID</IncludeRetElement>")
-        myP.Append("<IncludeRetElement>DataExtRet</IncludeRetElement>")
-        myP.Append("</CustomerQueryRq>")
-        myP.Append("</QBPOSXMLMsgsRq>")
-        myP.Append("</QBPOSXML>")
+        request.Append("<?xml version=""1.0"" encoding=""UTF-8""?><?qbposxml version=""2.0""?>")
+        request.Append("<QBPOSXML><QBPOSXMLMsgsRq onError = ""stopOnError"">")
+        request.AppendFormat("<CustomerQueryRq requestID=""{0}"">", 234523)
+        request.Append("<OwnerID>0</OwnerID>")
+        request.AppendFormat("<ListID>{0}</ListID>", inCustomerListID)
+        request.Append("<IncludeRetElement>CompanyName</IncludeRetElement>")
+        request.Append("<IncludeRetElement>FullName</IncludeRetElement>")
+        request.Append("<IncludeRetElement>ListID</IncludeRetElement>")
+        request.Append("<IncludeRetElement>CustomerID</IncludeRetElement>")
+        request.Append("<IncludeRetElement>DataExtRet</IncludeRetElement>")
+        request.Append("</CustomerQueryRq>")
+        request.Append("</QBPOSXMLMsgsRq>")
+        request.Append("</QBPOSXML>")
 
-        myBulkItemsDoc.LoadXml(_service.ProcessQBPOSXMLRequest(myP.ToString))
+        myBulkItemsDoc.LoadXml(_service.ProcessQBPOSXMLRequest(request.ToString))
 
         'Note: When a "qbposxml" element is added to the POS XML document, the XML is parsed differently. Basic xPath works best
         Dim myCustomersList As XmlNodeList = myBulkItemsDoc.SelectNodes("//QBPOSXML/QBPOSXMLMsgsRs/CustomerQueryRs/CustomerRet")
@@ -526,7 +526,7 @@ Module APP_Common
                 If reader.HasRows Then
                     While reader.Read
                         TareInfo.UID = CLng(reader.Item("UID"))
-                        TareInfo.UniqueLookLookUp = reader.Item("LicensePlate")
+                        TareInfo.UniqueLookUp = reader.Item("LicensePlate")
                         TareInfo.TareValue = CDbl(reader.Item("TareValue"))
                         TareInfo.TareRecordedDate = CDate(reader.Item("DteRecorded"))
                         TareInfo.TareDescription = reader.Item("Name")
@@ -729,17 +729,17 @@ Module APP_Common
     End Function
 
     Public Function FormatTextDate(ByVal incoming As DateTime, ByVal IncludeTime As Boolean) As String
-        Dim riff As String
+        Dim textDate As String
 
         ' Each part is padded to two digits and the hour is 24-hour. Example: hour 9, minute 5
         ' gives "09:05". The year is written as is.
-        riff = incoming.Year & "-" _
+        textDate = incoming.Year & "-" _
                & DoubleDigit(incoming.Month) & "-" _
                & DoubleDigit(incoming.Day) & " " _
                & DoubleDigit(incoming.Hour) & ":" _
                & DoubleDigit(incoming.Minute) & ":" _
                & DoubleDigit(incoming.Second)
-        Return riff
+        Return textDate
     End Function
 
     Private Function DoubleDigit(ByVal incoming As String) As String
@@ -938,9 +938,8 @@ Module APP_Common
                     Dim ItemView As Host.IPOSDocumentItems = CType(CachedReceiptEntity, Host.IPOSDocumentItems)
 
                     If IsNothing(ItemView.SelectedItem) = False Then
-                        Dim ScaleFields As New ScaleFields
-                        ScaleFields = ParseScaleFieldsFromItemDescription(CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of String)("Desc2"))
-                        _StoredTareInfo.UniqueLookLookUp = ScaleFields.TruckID
+                        Dim ScaleFields As ScaleFields = ParseScaleFieldsFromItemDescription(CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of String)("Desc2"))
+                        _StoredTareInfo.UniqueLookUp = ScaleFields.TruckID
                         Dim UOM As String
 
                         If ScaleFields.TruckID = String.Empty Then
@@ -983,23 +982,23 @@ Module APP_Common
         Try
             Dim AppendedString As New StringBuilder
 
-            Dim UOViaAttachedUOM As Double
+            Dim qtyInBaseUoM As Double
             ' The setting values are compared against the lowercased unit name, so the settings
             ' must be stored in lowercase to match.
             Select Case ItemBaseUnitOfMeasure.ToLower
                 Case getAppSetting("TonUOM")
                     ' There are 2000 lb in a short ton and 2204.6226218 lb in a metric ton.
                     ' Example: a net 30000 lb is 15 tons or 13.60777 metric tons.
-                    UOViaAttachedUOM = instScaleFields.NetWeight / 2000
+                    qtyInBaseUoM = instScaleFields.NetWeight / 2000
 
                 Case getAppSetting("MetricTonUOM")
-                    UOViaAttachedUOM = instScaleFields.NetWeight / 2204.6226218
+                    qtyInBaseUoM = instScaleFields.NetWeight / 2204.6226218
 
                 Case Else
-                    UOViaAttachedUOM = instScaleFields.NetWeight
+                    qtyInBaseUoM = instScaleFields.NetWeight
 
             End Select
-            If UOViaAttachedUOM <> 0 Then UOViaAttachedUOM = Math.Round(UOViaAttachedUOM, 5)
+            If qtyInBaseUoM <> 0 Then qtyInBaseUoM = Math.Round(qtyInBaseUoM, 5)
             If RecordTareInDesc Then
                 If DetailedTareInDesc Then
                     If ItemBaseUnitOfMeasure.ToLower = getAppSetting("TonUOM") _
@@ -1007,7 +1006,7 @@ Module APP_Common
                         ' The labels written here must match the ones
                         ' ParseScaleFieldsFromItemDescription searches for, because weighing in or
                         ' out reads this text back.
-                        AppendedString.AppendFormat("Truck ID: {1}{0}Time In: {2}{0}Weight In: {3}{0}Time Out: {4}{0}Weight Out: {5}{0}Net Weight: {8} lbs. / {6} {7}", vbNewLine, instScaleFields.TruckID, instScaleFields.TimeIn, instScaleFields.WeightIn, instScaleFields.TimeOut, instScaleFields.WeightOut, UOViaAttachedUOM, ItemBaseUnitOfMeasure, instScaleFields.NetWeight)
+                        AppendedString.AppendFormat("Truck ID: {1}{0}Time In: {2}{0}Weight In: {3}{0}Time Out: {4}{0}Weight Out: {5}{0}Net Weight: {8} lbs. / {6} {7}", vbNewLine, instScaleFields.TruckID, instScaleFields.TimeIn, instScaleFields.WeightIn, instScaleFields.TimeOut, instScaleFields.WeightOut, qtyInBaseUoM, ItemBaseUnitOfMeasure, instScaleFields.NetWeight)
                     Else
                         AppendedString.AppendFormat("Truck ID: {1}{0}Time In: {2}{0}Weight In: {3}{0}Time Out: {4}{0}Weight Out: {5}{0}Net Weight: {6} {7}", vbNewLine, instScaleFields.TruckID, instScaleFields.TimeIn, instScaleFields.WeightIn, instScaleFields.TimeOut, instScaleFields.WeightOut, instScaleFields.NetWeight, ItemBaseUnitOfMeasure)
                     End If
@@ -1066,7 +1065,7 @@ Module APP_Common
                     CType(CachedReceiptEntity, Host.IPOSDocumentItems).AddItem(CustomerID)
                     Dim StartTime As Date = Now()
                     Dim trackingTime As Date = Now()
-                    Dim trackingTicks As Long = CLng(0)
+                    Dim trackingTicks As Long = 0
 
                     ' AddItem only requests the customer change. The receipt's customer field is
                     ' polled every 100 ms, with messages pumped so the host can apply it, for up
@@ -1126,18 +1125,18 @@ Module APP_Common
                     If _gTruckScaleMode = "Selling" Then
 
 
-                        CType(CachedReceiptEntity, Host.IPOSData).SetFieldString(CommentsFieldName, String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: {3}{0}Weight Out: {4}{0}*/{5}", vbNewLine, gPromptedTareValue.UniqueLookLookUp, dteTimeIn, gPromptedTareValue.TareValue, inTransitWeight, currentComments))
+                        CType(CachedReceiptEntity, Host.IPOSData).SetFieldString(CommentsFieldName, String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: {3}{0}Weight Out: {4}{0}*/{5}", vbNewLine, gPromptedTareValue.UniqueLookUp, dteTimeIn, gPromptedTareValue.TareValue, inTransitWeight, currentComments))
 
 
                     ElseIf _gTruckScaleMode = "ReceivingNoTare" Then
 
 
-                        CType(CachedReceiptEntity, Host.IPOSData).SetFieldString(CommentsFieldName, String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: 0{0}Weight In: {3}{0}*/{4}", vbNewLine, gPromptedTareValue.UniqueLookLookUp, dteTimeIn, inTransitWeight, currentComments))
+                        CType(CachedReceiptEntity, Host.IPOSData).SetFieldString(CommentsFieldName, String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: 0{0}Weight In: {3}{0}*/{4}", vbNewLine, gPromptedTareValue.UniqueLookUp, dteTimeIn, inTransitWeight, currentComments))
 
 
                     Else
 
-                        CType(CachedReceiptEntity, Host.IPOSData).SetFieldString(CommentsFieldName, String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: {3}{0}Weight In: {4}{0}*/{5}", vbNewLine, gPromptedTareValue.UniqueLookLookUp, dteTimeIn, gPromptedTareValue.TareValue, inTransitWeight, currentComments))
+                        CType(CachedReceiptEntity, Host.IPOSData).SetFieldString(CommentsFieldName, String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: {3}{0}Weight In: {4}{0}*/{5}", vbNewLine, gPromptedTareValue.UniqueLookUp, dteTimeIn, gPromptedTareValue.TareValue, inTransitWeight, currentComments))
 
 
                     End If
@@ -1687,14 +1686,11 @@ Module APP_Common
                     ElseIf data.Item1.scanType = ScannedItemInfo.scanInputTypes.RandomWeightWithTotalPrice Then
                         If getAppSetting(CalcIsReverse) = True Then
                             'get item from cache and backtrack to find QBPrc1 by dividing total price + calculation weight, calculate actual quantity and set it
-                            Dim QuantityInThings As Decimal = 0
-
-
                             'sometimes a custom weight has a write-in price set to the box.. 
                             'if that's negative or false, then use the box price to calc qty like other custom weights
                             'but if it is positive, and is supplying us with a write-in price, use the amount enforced
                             'they set inside the item list to bypass this calculation and actually use to the scale pricing
-                            QuantityInThings = CalculateOrginalQty(DocumentType, CDec(data.Item1.totalPrice), CDec(CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)(FieldUsedToCalcQty)), TaxPercentage)
+                            Dim QuantityInThings As Decimal = CalculateOrginalQty(DocumentType, CDec(data.Item1.totalPrice), CDec(CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)(FieldUsedToCalcQty)), TaxPercentage)
 
                             ' CalculateOrginalQty returns 1 when a price is not positive. With a
                             ' zero QBPrc1, the tag total is therefore put into the amount instead
@@ -1774,9 +1770,7 @@ Module APP_Common
                             ItemView.SelectedItem.SetFieldValue(Of String)("Desc2", ScaleFields)
                         ElseIf getAppSetting(TagsContainWeightField) = "False" Then
 
-                            Dim QuantityInThings As Decimal = 0
-
-                            QuantityInThings = CalculateOrginalQty(DocumentType, CDec(data.Item1.totalPrice), CDec(CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)(FieldUsedToCalcQty)), TaxPercentage)
+                            Dim QuantityInThings As Decimal = CalculateOrginalQty(DocumentType, CDec(data.Item1.totalPrice), CDec(CType(ItemView.SelectedItem, Host.IPOSDataReader).GetFieldValue(Of Double)(FieldUsedToCalcQty)), TaxPercentage)
                             If getAppSetting(CalcIsReverse) = True Then
                                 ItemView.SelectedItem.SetFieldValue(Of Decimal)(QtyFieldName, QuantityInThings)
                             End If
@@ -1869,17 +1863,17 @@ Module APP_Common
     Private Function FindUOMName(ByVal _service As IPOSService, ByVal itemnumber As Long, ByVal UOMSpot As Integer) As String
         Dim RetUOMName As String = String.Empty
         Try
-            Dim yP As New Text.StringBuilder
+            Dim request As New Text.StringBuilder
             Dim ResultsDoc As New Xml.XmlDocument
 
-            yP.Append("<?xml version=""1.0"" encoding=""UTF-8""?><?qbposxml version=""2.0""?>")
-            yP.Append("<QBPOSXML><QBPOSXMLMsgsRq onError = ""stopOnError"">")
-            yP.Append("<ItemInventoryQueryRq requestID=""73932"">")
-            yP.AppendFormat("<ItemNumberFilter><MatchNumericCriterion>Equal</MatchNumericCriterion><ItemNumber>{0}</ItemNumber></ItemNumberFilter>", itemnumber.ToString)
+            request.Append("<?xml version=""1.0"" encoding=""UTF-8""?><?qbposxml version=""2.0""?>")
+            request.Append("<QBPOSXML><QBPOSXMLMsgsRq onError = ""stopOnError"">")
+            request.Append("<ItemInventoryQueryRq requestID=""73932"">")
+            request.AppendFormat("<ItemNumberFilter><MatchNumericCriterion>Equal</MatchNumericCriterion><ItemNumber>{0}</ItemNumber></ItemNumberFilter>", itemnumber.ToString)
 
-            yP.Append("<IncludeRetElement>UnitOfMeasure</IncludeRetElement>")
-            yP.Append("</ItemInventoryQueryRq></QBPOSXMLMsgsRq></QBPOSXML>")
-            Dim itemInven As String = _service.ProcessQBPOSXMLRequest(yP.ToString)
+            request.Append("<IncludeRetElement>UnitOfMeasure</IncludeRetElement>")
+            request.Append("</ItemInventoryQueryRq></QBPOSXMLMsgsRq></QBPOSXML>")
+            Dim itemInven As String = _service.ProcessQBPOSXMLRequest(request.ToString)
             ResultsDoc.LoadXml(itemInven)
 
             Dim itemInvens As XmlNodeList = ResultsDoc.SelectNodes("//QBPOSXML/QBPOSXMLMsgsRs/ItemInventoryQueryRs/ItemInventoryRet")
@@ -1917,17 +1911,17 @@ Module APP_Common
     Public Function FindItemByUPC(ByVal _service As IPOSService, ByVal Scan As String) As Integer
         Dim itemCount As Integer = 0
         Try
-            Dim yP As New Text.StringBuilder
+            Dim request As New Text.StringBuilder
             Dim ResultsDoc As New Xml.XmlDocument
 
-            yP.Append("<?xml version=""1.0"" encoding=""UTF-8""?><?qbposxml version=""2.0""?>")
-            yP.Append("<QBPOSXML><QBPOSXMLMsgsRq onError = ""stopOnError"">")
-            yP.Append("<ItemInventoryQueryRq requestID=""73931"">")
-            yP.AppendFormat("<UPCFilter><MatchStringCriterion>Equal</MatchStringCriterion><UPC>{0}</UPC></UPCFilter>", Scan)
+            request.Append("<?xml version=""1.0"" encoding=""UTF-8""?><?qbposxml version=""2.0""?>")
+            request.Append("<QBPOSXML><QBPOSXMLMsgsRq onError = ""stopOnError"">")
+            request.Append("<ItemInventoryQueryRq requestID=""73931"">")
+            request.AppendFormat("<UPCFilter><MatchStringCriterion>Equal</MatchStringCriterion><UPC>{0}</UPC></UPCFilter>", Scan)
 
-            yP.Append("<IncludeRetElement>ListID</IncludeRetElement>")
-            yP.Append("</ItemInventoryQueryRq></QBPOSXMLMsgsRq></QBPOSXML>")
-            Dim itemInven As String = _service.ProcessQBPOSXMLRequest(yP.ToString)
+            request.Append("<IncludeRetElement>ListID</IncludeRetElement>")
+            request.Append("</ItemInventoryQueryRq></QBPOSXMLMsgsRq></QBPOSXML>")
+            Dim itemInven As String = _service.ProcessQBPOSXMLRequest(request.ToString)
             ResultsDoc.LoadXml(itemInven)
 
             Dim itemInvens As XmlNodeList = ResultsDoc.SelectNodes("//QBPOSXML/QBPOSXMLMsgsRs/ItemInventoryQueryRs/ItemInventoryRet")
@@ -1954,7 +1948,7 @@ Module APP_Common
         Property UID As Int64
         Property TareValue As Double
         Property TareDescription As String
-        Property UniqueLookLookUp As String
+        Property UniqueLookUp As String
         Property TareRecordedDate As Date
         Property AllowAutoUpdate As Boolean
         Property DontAttachToCustomer As Boolean
@@ -1964,7 +1958,7 @@ Module APP_Common
         Sub Clear()
             _UID = Nothing
             _TareDescription = String.Empty
-            _UniqueLookLookUp = String.Empty
+            _UniqueLookUp = String.Empty
             _TareRecordedDate = Nothing
             _TareValue = Nothing
 
@@ -2016,23 +2010,23 @@ Module APP_Common
 
         Public ReadOnly Property ConvertedQty(ByVal BaseUoM As String) As Decimal
             Get
-                Dim UOViaAttachedUOM As Decimal
+                Dim qtyInBaseUoM As Decimal
                 Select Case BaseUoM.ToLower
                     Case getAppSetting("TonUOM")
-                        UOViaAttachedUOM = CDec(NetWeight / 2000)
+                        qtyInBaseUoM = CDec(NetWeight / 2000)
 
                     Case getAppSetting("MetricTonUOM")
-                        UOViaAttachedUOM = CDec(NetWeight / 2204.6226218)
+                        qtyInBaseUoM = CDec(NetWeight / 2204.6226218)
 
                     Case Else
-                        UOViaAttachedUOM = NetWeight
+                        qtyInBaseUoM = NetWeight
 
                 End Select
                 ' Comparing a Decimal with Nothing compares it with 0, so a zero quantity is not
                 ' rounded.
-                If UOViaAttachedUOM <> Nothing Then UOViaAttachedUOM = Math.Round(UOViaAttachedUOM, 5)
+                If qtyInBaseUoM <> Nothing Then qtyInBaseUoM = Math.Round(qtyInBaseUoM, 5)
 
-                Return UOViaAttachedUOM
+                Return qtyInBaseUoM
             End Get
         End Property
 

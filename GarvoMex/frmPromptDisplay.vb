@@ -31,7 +31,7 @@ Public Class frmPromptDisplay
         ''' <summary>
         ''' Shared, so every form and lookup uses the suggestions loaded last.
         ''' </summary>
-        Private Shared packages As List(Of AutoFillSuggestion)
+        Private Shared loadedSuggestions As List(Of AutoFillSuggestion)
         Public Shared CompletelookupList As AutoCompleteStringCollection
 
         Private Shared Sub WriteSuggestionsToFile(ByVal Suggestions As List(Of AutoFillSuggestion))
@@ -90,10 +90,10 @@ Public Class frmPromptDisplay
 
             Try
 
-                packages = ReadSuggestionsFromFile()
+                loadedSuggestions = ReadSuggestionsFromFile()
 
                 CompletelookupList = New AutoCompleteStringCollection()
-                For Each a As AutoFillSuggestion In packages
+                For Each a As AutoFillSuggestion In loadedSuggestions
                     CompletelookupList.AddRange(a.lookups.ToArray)
                 Next
 
@@ -115,7 +115,7 @@ Public Class frmPromptDisplay
         ''' <summary>
         ''' Matches case-insensitively against every lookup, and the first suggestion containing the
         ''' text wins. Unmatched text comes back as typed when OnlyReturnValidValues is False and as
-        ''' empty otherwise. Any exception, such as packages never loaded, also returns empty.
+        ''' empty otherwise. Any exception, such as the suggestions never loaded, also returns empty.
         ''' </summary>
         Public Shared Function LookupValue(ByVal ItemToLookup As String, ByVal OnlyReturnValidValues As Boolean) As String
 
@@ -124,7 +124,7 @@ Public Class frmPromptDisplay
 
                 Dim compareItem As String = ItemToLookup.ToLower
 
-                For Each a As PopUpPrompt.AutoFillSuggestion In packages
+                For Each a As PopUpPrompt.AutoFillSuggestion In loadedSuggestions
                     For Each s As String In a.lookups
                         If s.ToLower = compareItem Then
                             KeyValue = a.KeyValue
@@ -148,13 +148,13 @@ Public Class frmPromptDisplay
 
         End Function
 
-        Public Shared Function ParsePopUpPrompt(ByVal InStr As String) As List(Of PopUpPrompt)
+        Public Shared Function ParsePopUpPrompt(ByVal text As String) As List(Of PopUpPrompt)
             Try
                 Dim Prompts As List(Of PopUpPrompt) = New List(Of PopUpPrompt)
 
-                ' Positions found in this lowered copy are used on InStr, so "<PROMPT:" also
+                ' Positions found in this lowered copy are used on text, so "<PROMPT:" also
                 ' matches while the prompt text keeps its casing.
-                Dim searchStr As String = InStr.ToLower
+                Dim searchStr As String = text.ToLower
 
                 ' 8 is the length of "<prompt:". When no tag is found, IndexOf gives -1, so ctr
                 ' becomes 7 and the loop ends.
@@ -174,11 +174,11 @@ Public Class frmPromptDisplay
                     End If
 
                     If PopUpPrompt.PromptResponseRequired Then
-                        PopUpPrompt.PromptText = InStr.Substring(ctr, ColonPosition - ctr)
+                        PopUpPrompt.PromptText = text.Substring(ctr, ColonPosition - ctr)
                     Else
                         ' Otherwise the text runs to ">" with one trailing colon dropped:
                         ' "<prompt:Lot:>" gives "Lot".
-                        PopUpPrompt.PromptText = InStr.Substring(ctr, EndPosition - ctr)
+                        PopUpPrompt.PromptText = text.Substring(ctr, EndPosition - ctr)
                         If PopUpPrompt.PromptText.EndsWith(":") Then PopUpPrompt.PromptText = PopUpPrompt.PromptText.Substring(0, PopUpPrompt.PromptText.Length - 1)
                     End If
 
@@ -244,8 +244,8 @@ Public Class frmPromptDisplay
             For Each p As PopUpPrompt In Prompts
                 ctr += 1
 
-                Dim ipnlInfo As New Label
-                With ipnlInfo
+                Dim lblPrompt As New Label
+                With lblPrompt
                     .Name = "lblPrompt" & p.ID.ToString
                     .Height = 26
                     .Width = 200
@@ -269,10 +269,10 @@ Public Class frmPromptDisplay
                     LastX = .Right
                 End With
 
-                Me.Controls.Add(ipnlInfo)
+                Me.Controls.Add(lblPrompt)
 
-                Dim itxt As New TextBox
-                With itxt
+                Dim txtPrompt As New TextBox
+                With txtPrompt
                     .Name = "txtPrompt" & p.ID.ToString
                     AddHandler .Leave, AddressOf OntxtLeave
                     .Height = 26
@@ -282,11 +282,11 @@ Public Class frmPromptDisplay
                     If ctr = 1 Then
                         .Location = New Point(LastX + 15, 10)
                     Else
-                        .Location = New Point(LastX + 15, ipnlInfo.Location.Y)
+                        .Location = New Point(LastX + 15, lblPrompt.Location.Y)
                     End If
                     If txt1st Is Nothing Then
-                        txt1st = itxt
-                        itxt.TabIndex = 0
+                        txt1st = txtPrompt
+                        txtPrompt.TabIndex = 0
                     End If
                     .AutoCompleteMode = AutoCompleteMode.Append
                     .AutoCompleteSource = AutoCompleteSource.CustomSource
@@ -295,7 +295,7 @@ Public Class frmPromptDisplay
                     .AutoCompleteCustomSource = PopUpPrompt.CompletelookupList
                 End With
 
-                Me.Controls.Add(itxt)
+                Me.Controls.Add(txtPrompt)
 
             Next
 

@@ -7,18 +7,18 @@ Public Class frmPromptTare
         Private _Name As String
         Private _Value As Decimal
         Private _UID As Long
-        Private _UniqueLookLookUp As String
+        Private _UniqueLookUp As String
 
         ''' <summary>
         ''' Value arrives as text and is converted to Decimal on assignment, so non-numeric text
         ''' throws here.
         ''' </summary>
-        Public Sub New(ByVal Name As String, ByVal Value As String, ByVal UID As Long, ByVal UniqueLookLookUp As String)
+        Public Sub New(ByVal Name As String, ByVal Value As String, ByVal UID As Long, ByVal UniqueLookUp As String)
 
             _Value = Value
             _Name = Name
             _UID = UID
-            _UniqueLookLookUp = UniqueLookLookUp
+            _UniqueLookUp = UniqueLookUp
 
         End Sub
 
@@ -29,9 +29,9 @@ Public Class frmPromptTare
             End Get
         End Property
 
-        Public ReadOnly Property UniqueLookLookUp() As String
+        Public ReadOnly Property UniqueLookUp() As String
             Get
-                Return _UniqueLookLookUp
+                Return _UniqueLookUp
             End Get
         End Property
 
@@ -124,7 +124,7 @@ Public Class frmPromptTare
             If dr.HasRows Then
                 While dr.Read
                     ' A truck without a tare is shown and stored as "0.0". The plate becomes
-                    ' UniqueLookLookUp.
+                    ' UniqueLookUp.
                     Me.cmbTareValues.Items.Add(New DataItem(dr("Name") & " - " & dr("LicensePlate") & " - " & IsNull(dr("TareValue"), "0.0"), IsNull(dr("TareValue"), "0.0"), CType(dr("UID"), Long), CType(dr("LicensePlate"), String)))
                 End While
             End If
@@ -183,7 +183,7 @@ Public Class frmPromptTare
                     Dim SelVal As String = cmbTareValues.Text
                     ' Non-numeric text is not taken: the dialog stays open for the operator to
                     ' correct it. An empty box leaves TareValue unchanged and the form hides below.
-                    ' The typed path never sets UID, UniqueLookLookUp or TareDescription, so those
+                    ' The typed path never sets UID, UniqueLookUp or TareDescription, so those
                     ' keep earlier values.
                     If SelVal <> String.Empty AndAlso Not IsNumeric(SelVal) Then Exit Sub
                     If IsNumeric(SelVal) Then
@@ -217,11 +217,11 @@ Public Class frmPromptTare
                 ' The type must match exactly; a subclass of DataItem would be logged as unknown.
                 If cmbTareValues.SelectedItem.GetType Is GetType(DataItem) Then
                     Try
-                        Dim ThisDataITem As DataItem = cmbTareValues.SelectedItem
-                        gPromptedTareValue.TareValue = Convert.ToDouble(ThisDataITem.Value)
-                        gPromptedTareValue.UniqueLookLookUp = ThisDataITem.UniqueLookLookUp
-                        gPromptedTareValue.UID = ThisDataITem.UID
-                        gPromptedTareValue.TareDescription = ThisDataITem.Name
+                        Dim selectedTare As DataItem = cmbTareValues.SelectedItem
+                        gPromptedTareValue.TareValue = Convert.ToDouble(selectedTare.Value)
+                        gPromptedTareValue.UniqueLookUp = selectedTare.UniqueLookUp
+                        gPromptedTareValue.UID = selectedTare.UID
+                        gPromptedTareValue.TareDescription = selectedTare.Name
                     Catch ex As Exception
                         WriteErrorLog(Now.ToString & " --- frmPromptTare.btnUseTare.Click(PreSet Tare) --- " & ex.Message)
                     End Try

@@ -7,7 +7,7 @@ Public Class frmRandomWeight
     ''' Bound through Handles MyBase.Load, so the controls are filled before the panel is first
     ''' shown.
     ''' </summary>
-    Private Sub frmMisc_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmRandomWeight_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         LoadSettings()
 
     End Sub

@@ -4,7 +4,7 @@ Public Class frmSetupInterview
     Private subIndex As Integer
     Private UnsavedChanges As Boolean
 
-#Region "Project 3N Forms"
+#Region "Pages"
 
     Friend Welcome As frmWelcome
     Friend RandomWeight As frmRandomWeight

@@ -277,7 +277,7 @@ Public Class frmStoredTares
                             gPromptedTareValue.TareDescription = row.Cells("TheTareName").Value.ToString
                             gPromptedTareValue.TareValue = row.Cells("TareValue").Value.ToString
                             gPromptedTareValue.TareRecordedDate = row.Cells("DteRecorded").Value.ToString
-                            gPromptedTareValue.UniqueLookLookUp = row.Cells("LicensePlate").Value.ToString
+                            gPromptedTareValue.UniqueLookUp = row.Cells("LicensePlate").Value.ToString
                             gPromptedTareValue.CustomerListID = row.Cells("POSCustomerListID").Value
 
                             If row.Cells("AllowAutoUpdate").Value IsNot DBNull.Value Then
@@ -312,7 +312,7 @@ Public Class frmStoredTares
                             gPromptedTareValue.TareDescription = row.Cells("TheTareName").Value.ToString
                             gPromptedTareValue.TareValue = row.Cells("TareValue").Value.ToString
                             gPromptedTareValue.TareRecordedDate = row.Cells("DteRecorded").Value.ToString
-                            gPromptedTareValue.UniqueLookLookUp = row.Cells("LicensePlate").Value.ToString
+                            gPromptedTareValue.UniqueLookUp = row.Cells("LicensePlate").Value.ToString
                             gPromptedTareValue.CustomerListID = row.Cells("POSCustomerListID").Value
                             gPromptedTareValue.UID = row.Cells("UID").Value
 
@@ -361,7 +361,7 @@ Public Class frmStoredTares
         End Try
     End Sub
 
-    Private Sub lstTare_CellClick(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellClick
+    Private Sub DataGridView1_CellClick(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellClick
         Try
             ' RowIndex -1 is the header row. Header clicks only store TareSortOrder, and
             ' SearchForTare does not use that setting for its ORDER BY.
@@ -529,7 +529,7 @@ Public Class frmStoredTares
 
     Private Sub cmdSetTare_Click(sender As System.Object, e As System.EventArgs) Handles cmdSetTare.Click
         Try
-            Dim gWeightObject As Decimal
+            Dim weight As Decimal
             If RWCurrent < 1 Then
                 RWCurrent += 1
             End If
@@ -538,8 +538,8 @@ Public Class frmStoredTares
                 Threading.Thread.Sleep(200) 'Slow down the spinning
                 Application.DoEvents()
             Loop
-            gWeightObject = ScaleManagment.ReadSharedScaleWeight(True, CInt(getAppSetting("StableWeightTimeout")))
-            txtTareValue.Text = gWeightObject.ToString
+            weight = ScaleManagment.ReadSharedScaleWeight(True, CInt(getAppSetting("StableWeightTimeout")))
+            txtTareValue.Text = weight.ToString
         Catch ex As Exception
             WriteErrorLog(Now.ToString & " --- QBPOSAddon.frmEditTruck.cmdSetTare_Click() --- " & ex.Message)
         End Try

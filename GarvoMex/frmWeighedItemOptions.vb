@@ -2,7 +2,7 @@ Imports System.ComponentModel
 
 Public Class frmWeighedItemOptions
 
-    Private Sub frmMisc_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmWeighedItemOptions_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         LoadSettings()
     End Sub
 

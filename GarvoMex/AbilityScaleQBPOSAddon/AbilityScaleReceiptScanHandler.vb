@@ -22,7 +22,7 @@ Public Class AbilityScaleReceiptScanHandler
             ' Each decoded scan is paired with only the next receipt change (Take(1)).
             ' UpdateQuantity therefore runs once per scan, on the receipt as it stands after that
             ' change.
-            Dim receiptChanged As IObservable(Of IPOSEntity) = service.WhenDocumentChanged.Where(Function(x) x.SchemaType = POSSchemaType.Receipt)
+            Dim receiptChanged As IObservable(Of IPOSEntity) = service.WhenDocumentChanged.Where(Function(x) x.SchemaType = POSSchemaType.SalesReceipt)
             _subscription = _whenScanHandled.SelectMany(Function(ScanedInfo) receiptChanged.Take(1), Function(ScanedInfo As ScannedItemInfo, entity As IPOSEntity) Tuple.Create(Of ScannedItemInfo, IPOSEntity)(ScanedInfo, entity)).Do(AddressOf UpdateQuantity).Subscribe()
         Catch ex As Exception
             APP_Common.WriteLog("AbilityScaleReceiptScanHandler.New() --- " & ex.Message, APP_Common.POSLoggerSeverity.Error)
@@ -30,7 +30,7 @@ Public Class AbilityScaleReceiptScanHandler
     End Sub
     Public Function HandleScan(scan As String) As String Implements IScanHandler.HandleScan
         Try
-            Dim HauntedHandle As Boolean = False
+            Dim isTruckTicket As Boolean = False
             Dim Data As ScannedItemInfo = Nothing
             ' Or evaluates both settings. Returning the scan unchanged leaves it to the host as an
             ' ordinary barcode.
@@ -44,7 +44,7 @@ Public Class AbilityScaleReceiptScanHandler
                 ' Nothing, so the scan is returned unchanged.
                 If scan.Substring(0, 1).ToLower = "t" Then
                     If APP_Config.getAppSetting("AllowScrapFunctions") Then
-                        HauntedHandle = APP_Common.ParseTruckBarcode(scan, _service, "BillToCustSID", "Comments")
+                        isTruckTicket = APP_Common.ParseTruckBarcode(scan, _service, "BillToCustSID", "Comments")
                     Else
                         _service.ShowMessage("Integrated Scale doesnt seem to be configured to use truck functions at this time, Please contact Contoso Systems")
                     End If
@@ -57,7 +57,7 @@ Public Class AbilityScaleReceiptScanHandler
             ' A truck ticket that ParseTruckBarcode reports as handled returns an empty string.
             ' Any other scan that did not decode is passed through as is.
             If Data Is Nothing OrElse Data.itemUPC = String.Empty Then
-                If HauntedHandle Then
+                If isTruckTicket Then
                     APP_Common.WriteLog("AbilityScaleReceiptScanHandler.HandleScan() --- Haunted Handle return Empty", APP_Common.POSLoggerSeverity.Debug)
                     Return String.Empty
                 End If
@@ -102,11 +102,7 @@ Public Class AbilityScaleReceiptScanHandler
     End Function
     Private Sub UpdateQuantity(data As Tuple(Of ScannedItemInfo, IPOSEntity))
         Try
-            Dim QtyFieldName As String = "Qty"
-            Dim ExtPrcFieldName As String = "ExtPrc"
-            Dim InvPrcFieldName As String = "InvcItemPrc"
-            Dim QBPrc1FieldName As String = "QBPrc1"
-            APP_Common.UpdateDocumentQuantities(APP_Common.QBPOSDocumentType.SalesReceipt, data, _service, QtyFieldName, ExtPrcFieldName, InvPrcFieldName, QBPrc1FieldName)
+            APP_Common.UpdateDocumentQuantities(APP_Common.QBPOSDocumentType.SalesReceipt, data, _service, "Qty", "ExtPrc", "InvcItemPrc", "QBPrc1")
         Catch ex As Exception
             APP_Common.WriteLog("AbilityScaleReceiptScanHandler.UpdateQuantity() --- " & ex.Message, APP_Common.POSLoggerSeverity.Error)
         End Try

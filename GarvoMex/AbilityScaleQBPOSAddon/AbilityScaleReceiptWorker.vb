@@ -40,7 +40,6 @@ Namespace AbilityScaleQBPOSAddon
 
         <ImportingConstructor()> _
         Public Sub New(ByVal service As IPOSService)
-            ' BEGIN INITIALIZION
             SetPOSLogger(service.GetLogger(Me.GetType()))
 
             ' RWCount only ever grows and gives each worker its log ID. RWCurrent counts workers
@@ -161,8 +160,7 @@ Namespace AbilityScaleQBPOSAddon
             If Not CachedReceiptEntity Is Nothing Then
                 WriteLog("BarcodeScanned.HandleScan() --- ", POSLoggerSeverity.Debug)
                 Dim sels As IPOSDocumentItems = CachedReceiptEntity
-                Dim result As ScannedItemInfo = Nothing
-                result = ParseRandomWeightBarcode(QBPOSDocumentType.SalesReceipt, e.Barcode)
+                Dim result As ScannedItemInfo = ParseRandomWeightBarcode(QBPOSDocumentType.SalesReceipt, e.Barcode)
 
                 ' A barcode that isn't a weight barcode, or has no UPC, is added to the receipt as
                 ' scanned.
@@ -196,13 +194,7 @@ Namespace AbilityScaleQBPOSAddon
             ' Exceptions are caught here because an error escaping the Do step would end the Rx
             ' subscription and stop later scans from updating quantities.
             Try
-
-                Dim fieldname_Qty As String = "Qty"
-                Dim fieldname_ExtPrc As String = "ExtPrc"
-                Dim fieldname_InvcItemPrc As String = "InvcItemPrc"
-                Dim fieldname_QBPrc1 As String = "QBPrc1"
-
-                UpdateDocumentQuantities(QBPOSDocumentType.SalesReceipt, data, _service, fieldname_Qty, fieldname_ExtPrc, fieldname_InvcItemPrc, fieldname_QBPrc1)
+                UpdateDocumentQuantities(QBPOSDocumentType.SalesReceipt, data, _service, "Qty", "ExtPrc", "InvcItemPrc", "QBPrc1")
             Catch ex As Exception
                 WriteLog("AbilityScaleReceiptWorker.UpdateQuantity() --- " & ex.Message, POSLoggerSeverity.Error)
             End Try
@@ -287,9 +279,9 @@ Namespace AbilityScaleQBPOSAddon
                             ' length and throws. The empty Catch then ends the loop for the
                             ' remaining lines.
                             EndStringPosition = InStr(StartStringPosition, itemDescString, "Time In:")
-                            savedTareInfo.UniqueLookLookUp = Trim(Mid(itemDescString, StartStringPosition, EndStringPosition - StartStringPosition - 1))
+                            savedTareInfo.UniqueLookUp = Trim(Mid(itemDescString, StartStringPosition, EndStringPosition - StartStringPosition - 1))
 
-                            If savedTareInfo.UniqueLookLookUp <> String.Empty Then
+                            If savedTareInfo.UniqueLookUp <> String.Empty Then
 
                                 StartStringPosition = InStr(itemDescString, "Weight In:") + Len("Weight In: ")
                                 EndStringPosition = InStr(StartStringPosition, itemDescString, "Time Out:")
@@ -299,18 +291,18 @@ Namespace AbilityScaleQBPOSAddon
                                 EndStringPosition = InStr(StartStringPosition, itemDescString, "Net Weight:")
                                 Dim WeightOut As Double = Mid(itemDescString, StartStringPosition, EndStringPosition - StartStringPosition - 1)
 
-                                Dim CheckweightOut As Double
+                                Dim tareWeight As Double
                                 ' The lighter of the two readings is the one saved as the truck's
                                 ' tare. For example, in 32000 and out 14000 saves 14000.
                                 If WeightIn <= WeightOut Then
-                                    CheckweightOut = WeightIn
+                                    tareWeight = WeightIn
                                 Else
-                                    CheckweightOut = WeightOut
+                                    tareWeight = WeightOut
                                 End If
 
                                 ' This replaces the parsed record with the stored one. A default
                                 ' UID means no stored truck matched, and nothing is saved.
-                                savedTareInfo = FindTruckTare(savedTareInfo.UniqueLookLookUp)
+                                savedTareInfo = FindTruckTare(savedTareInfo.UniqueLookUp)
 
                                 If savedTareInfo.AllowAutoUpdate Then
                                     Dim NeedsSave As Boolean = False
@@ -323,7 +315,7 @@ Namespace AbilityScaleQBPOSAddon
                                             savedTareInfo.CustomerListID = CType(CachedReceiptEntity, IPOSDataReader).GetFieldValue(Of Long)("BillToCustSID")
                                             NeedsSave = True
                                         End If
-                                        SaveTareToTruck(savedTareInfo.UID, CheckweightOut, savedTareInfo.CustomerListID, NeedsSave)
+                                        SaveTareToTruck(savedTareInfo.UID, tareWeight, savedTareInfo.CustomerListID, NeedsSave)
                                     End If
 
                                 End If
@@ -344,12 +336,10 @@ Namespace AbilityScaleQBPOSAddon
         ''' </summary>
         Private Function PromptforSOOriginDest(ByRef MainPOSThreadDispatcher As System.Windows.Threading.Dispatcher) As Boolean
             Try
-                Dim csri As IPOSDocumentItems = CachedReceiptEntity
-                For Each _lineItem As IPOSData In csri.Items
+                Dim receiptItems As IPOSDocumentItems = CachedReceiptEntity
+                For Each _lineItem As IPOSData In receiptItems.Items
                     'Set up a new fields instance for each line item we encounter.
-                    Dim lineScaleFields As New ScaleFields
-
-                    lineScaleFields = ParseScaleFieldsFromItemDescription(CType(_lineItem, IPOSDataReader).GetFieldString("Desc2"))
+                    Dim lineScaleFields As ScaleFields = ParseScaleFieldsFromItemDescription(CType(_lineItem, IPOSDataReader).GetFieldString("Desc2"))
 
                     If lineScaleFields.Destination = String.Empty Or lineScaleFields.Origin = String.Empty Then
                         Dim PopUpPromptList As New List(Of frmPromptDisplay.PopUpPrompt)
@@ -417,9 +407,9 @@ Namespace AbilityScaleQBPOSAddon
             If getAppSetting("EnableScale") Then
                 Try
                     If ismodified And isNew Then
-                        Dim csri As IPOSDocumentItems = posEntity
-                        If csri.SelectedItem IsNot Nothing Then
-                            Dim ItemCountchanged As Boolean
+                        Dim receiptItems As IPOSDocumentItems = posEntity
+                        If receiptItems.SelectedItem IsNot Nothing Then
+                            Dim canWeigh As Boolean
 
                             Dim searchField As String = getAppSetting("ScaleSearchField")
                             Dim searchText As String = getAppSetting("ScaleSearchText").ToLower
@@ -427,20 +417,20 @@ Namespace AbilityScaleQBPOSAddon
 
                             ' Concatenating with String.Empty turns a Nothing field into "", so
                             ' the ToLower calls below don't throw.
-                            Dim itemName As String = String.Empty & CType(csri.SelectedItem, IPOSDataReader).GetFieldString("Desc1")
-                            Dim itemDesc As String = String.Empty & CType(csri.SelectedItem, IPOSDataReader).GetFieldString("Desc2")
+                            Dim itemName As String = String.Empty & CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString("Desc1")
+                            Dim itemDesc As String = String.Empty & CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString("Desc2")
                             Dim SOLookup As String = CType(posEntity, IPOSDataReader).GetFieldString("SOLookup")
-                            Dim fieldValue As String = String.Empty & CType(csri.SelectedItem, IPOSDataReader).GetFieldString(searchField)
+                            Dim fieldValue As String = String.Empty & CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString(searchField)
                             fieldValue = fieldValue.ToLower
-                            Dim WorkOrder As String = String.Empty
-                            If CType(csri.SelectedItem, IPOSDataReader).GetFieldString("UnitOfMeasure") IsNot Nothing Then
-                                WorkOrder = CType(csri.SelectedItem, IPOSDataReader).GetFieldString("UnitOfMeasure").ToLower
+                            Dim lineUoM As String = String.Empty
+                            If CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString("UnitOfMeasure") IsNot Nothing Then
+                                lineUoM = CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString("UnitOfMeasure").ToLower
                             End If
 
                             If getAppSetting("EnableOriginDestination") Then
                                 ' At most one delay thread runs at a time, and SODelayThreadExists
                                 ' is shared by every worker. When a thread is already running,
-                                ' ItemCountchanged stays False and the weighing branch below is
+                                ' canWeigh stays False and the weighing branch below is
                                 ' skipped for this pass.
                                 If Not SODelayThreadExists And (OriginDestinationSODelay Is Nothing OrElse Not OriginDestinationSODelay.Status = Threading.Tasks.TaskStatus.Running) Then
                                     SODelayThreadExists = True
@@ -467,7 +457,7 @@ Namespace AbilityScaleQBPOSAddon
 
                                                                                             End If
                                                                                             WriteLog(" --- QBPOSAddon.EditReceiptState.ReceiptItemCountChanged(Finished waiting for SO conversion)", POSLoggerSeverity.Info)
-                                                                                            ItemCountchanged = PromptforSOOriginDest(MainPOSThreadDispatcher)
+                                                                                            canWeigh = PromptforSOOriginDest(MainPOSThreadDispatcher)
                                                                                             SODelayThreadExists = False
                                                                                         End Sub)
                                     OriginDestinationThread.Start()
@@ -481,13 +471,11 @@ Namespace AbilityScaleQBPOSAddon
                             Else
                                 ' Without origin/destination prompting, weighing is always
                                 ' allowed.
-                                ItemCountchanged = True
+                                canWeigh = True
                             End If
                             'Done looking up SO origin and destination to convert to SR
 
-                            Dim lineScaleFields As New ScaleFields
-
-                            lineScaleFields = ParseScaleFieldsFromItemDescription(CType(csri.SelectedItem, IPOSDataReader).GetFieldString("Desc2"))
+                            Dim lineScaleFields As ScaleFields = ParseScaleFieldsFromItemDescription(CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString("Desc2"))
 
                             'check if this is a surcharge line item
                             If fieldValue.ToLower.Contains(getAppSetting("SurchargeSearchText").ToLower) Then
@@ -495,9 +483,9 @@ Namespace AbilityScaleQBPOSAddon
                                 Try
                                     Dim SurchargePercent As Double = 0.0
                                     ' A non-numeric percent field skips the whole surcharge step.
-                                    If IsNumeric(CType(csri.SelectedItem, IPOSDataReader).GetFieldString(getAppSetting("SurchargePercentFieldName"))) Then
+                                    If IsNumeric(CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString(getAppSetting("SurchargePercentFieldName"))) Then
                                         Try
-                                            SurchargePercent = CType(csri.SelectedItem, IPOSDataReader).GetFieldString(getAppSetting("SurchargePercentFieldName"))
+                                            SurchargePercent = CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString(getAppSetting("SurchargePercentFieldName"))
                                         Catch
                                             'false numeric conversion do nothing
                                         End Try
@@ -509,11 +497,11 @@ Namespace AbilityScaleQBPOSAddon
                                         ' The price is written only while it is still 0, so an
                                         ' existing price is never overwritten. If the rounded
                                         ' total is also 0, the line is left alone.
-                                        If (CType(csri.SelectedItem, IPOSDataReader).GetFieldValue(Of Double)("InvcItemPrc") = 0) AndAlso _
-                                                (CType(csri.SelectedItem, IPOSDataReader).GetFieldValue(Of Double)("InvcItemPrc") <> SurchargeLineTotal) Then
+                                        If (CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldValue(Of Double)("InvcItemPrc") = 0) AndAlso _
+                                                (CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldValue(Of Double)("InvcItemPrc") <> SurchargeLineTotal) Then
                                             ' This writes the unrounded product. For example, 0.05
                                             ' × 123.40 writes 6.17, not 6.
-                                            csri.SelectedItem.SetFieldValue(Of Double)("InvcItemPrc", SurchargePercent * CType(posEntity, IPOSDataReader).GetFieldValue(Of Double)("Subtotal"))
+                                            receiptItems.SelectedItem.SetFieldValue(Of Double)("InvcItemPrc", SurchargePercent * CType(posEntity, IPOSDataReader).GetFieldValue(Of Double)("Subtotal"))
 
                                         End If
 
@@ -571,22 +559,22 @@ Namespace AbilityScaleQBPOSAddon
 
 
                                         lineScaleFields.TimeOut = Now.ToShortDateString & " " & Now.ToShortTimeString
-                                        Dim itemUoM As String = GetItemUoM(_service, CType(csri.SelectedItem, IPOSDataReader).GetFieldValue(Of Long)("ItemSID"))
+                                        Dim itemUoM As String = GetItemUoM(_service, CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldValue(Of Long)("ItemSID"))
 
                                         LogTruckScaleLineItem(CType(posEntity, IPOSDataReader).GetFieldValue(Of Long)("DocSID"), CType(posEntity, IPOSDataReader).GetFieldValue(Of Integer)("InvcNum"), Now.ToString, itemName, lineScaleFields.TruckID, lineScaleFields.WeightIn, lineScaleFields.TimeIn, TruckWeight, lineScaleFields.TimeOut)
-                                        csri.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, True, True))
-                                        csri.SelectedItem.SetFieldValue(Of Double)("Qty", CType(lineScaleFields.ConvertedQty(itemUoM), Double))
+                                        receiptItems.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, True, True))
+                                        receiptItems.SelectedItem.SetFieldValue(Of Double)("Qty", CType(lineScaleFields.ConvertedQty(itemUoM), Double))
                                         ' The comment block is stripped only after the line's
                                         ' Desc2 and Qty have been updated.
                                         CType(posEntity, IPOSData).SetFieldString("Comments", TruckTareComments)
 
                                     End If
                                 Else
-                                    If fieldValue.Contains(searchText) And ItemCountchanged Then
+                                    If fieldValue.Contains(searchText) And canWeigh Then
                                         ' "all" and "not in use" accept any unit. Otherwise the
-                                        ' line's UnitOfMeasure, held in WorkOrder, must equal
+                                        ' line's UnitOfMeasure, held in lineUoM, must equal
                                         ' ScaleUoMValue, compared in lowercase.
-                                        If WorkOrder.Equals(UoM) OrElse UoM.Equals("all") OrElse UoM.Equals("not in use") Then
+                                        If lineUoM.Equals(UoM) OrElse UoM.Equals("all") OrElse UoM.Equals("not in use") Then
                                             ' Lines whose Desc2 already contains "*W" (in any
                                             ' case) are not weighed again.
                                             If InStr(itemDesc, "*W", vbTextCompare) = 0 Then
@@ -596,8 +584,8 @@ Namespace AbilityScaleQBPOSAddon
                                                     ' is reset to 0 (Nothing as Double) and this pass
                                                     ' ends, so weighing only happens on a pass where the
                                                     ' line's Qty is already 0.
-                                                    If CType(csri.SelectedItem, IPOSDataReader).GetFieldValue(Of Double)("Qty") Then
-                                                        csri.SelectedItem.SetFieldValue(Of Double)("Qty", Nothing)
+                                                    If CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldValue(Of Double)("Qty") Then
+                                                        receiptItems.SelectedItem.SetFieldValue(Of Double)("Qty", Nothing)
                                                         _gReceiptWorkerIsRunning = False
                                                         Exit Sub
                                                     End If
@@ -696,7 +684,7 @@ Namespace AbilityScaleQBPOSAddon
                                                         '***********************************************
                                                         'Set the qty to the tare weight
                                                         ''*********************************************
-                                                        Dim itemUoM As String = GetItemUoM(_service, CType(csri.SelectedItem, IPOSDataReader).GetFieldValue(Of Long)("ItemSID"))
+                                                        Dim itemUoM As String = GetItemUoM(_service, CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldValue(Of Long)("ItemSID"))
 
                                                         Dim uomScale As String = itemUoM.ToLower
                                                         ' The divisors are pounds per ton: 2000 per short
@@ -717,12 +705,12 @@ Namespace AbilityScaleQBPOSAddon
                                                         If formattedWeight Then
                                                             formattedWeight = Math.Round(formattedWeight, 5)
                                                         End If
-                                                        csri.SelectedItem.SetFieldValue(Of Double)("Qty", formattedWeight)
+                                                        receiptItems.SelectedItem.SetFieldValue(Of Double)("Qty", formattedWeight)
 
                                                         If getAppSetting("UseQuantityDiscounts") Then
                                                             'format the line item price
-                                                            Dim NewPrice As Decimal = priceFromQuantity(_service, Weight, CType(csri.SelectedItem, IPOSDataReader).GetFieldValue(Of Long)("ItemSID").ToString)
-                                                            csri.SelectedItem.SetFieldValue(Of Double)("InvcItemPrc", NewPrice)
+                                                            Dim NewPrice As Decimal = priceFromQuantity(_service, Weight, CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldValue(Of Long)("ItemSID").ToString)
+                                                            receiptItems.SelectedItem.SetFieldValue(Of Double)("InvcItemPrc", NewPrice)
                                                         End If
 
                                                         lineScaleFields.TimeIn = Now.ToShortDateString & " " & Now.ToShortTimeString
@@ -736,17 +724,17 @@ Namespace AbilityScaleQBPOSAddon
                                                         Else
                                                             lineScaleFields.WeightOut = getAppSetting("GlobalTare")
                                                         End If
-                                                        lineScaleFields.OriginalString = CType(csri.SelectedItem, IPOSDataReader).GetFieldString("Desc2")
+                                                        lineScaleFields.OriginalString = CType(receiptItems.SelectedItem, IPOSDataReader).GetFieldString("Desc2")
 
                                                         If getAppSetting("RecordTareInDesc") Then
                                                             If getAppSetting("AllowScrapFunctions") Then
-                                                                csri.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, True, True))
-                                                                LogTruckScaleLineItem(CType(posEntity, IPOSDataReader).GetFieldValue(Of Long)("DocSID"), CType(posEntity, IPOSDataReader).GetFieldValue(Of Integer)("InvcNum"), Now.ToString, itemName, gPromptedTareValue.UniqueLookLookUp, Weight, lineScaleFields.TimeIn, gPromptedTareValue.TareValue, lineScaleFields.TimeOut)
+                                                                receiptItems.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, True, True))
+                                                                LogTruckScaleLineItem(CType(posEntity, IPOSDataReader).GetFieldValue(Of Long)("DocSID"), CType(posEntity, IPOSDataReader).GetFieldValue(Of Integer)("InvcNum"), Now.ToString, itemName, gPromptedTareValue.UniqueLookUp, Weight, lineScaleFields.TimeIn, gPromptedTareValue.TareValue, lineScaleFields.TimeOut)
                                                             Else
-                                                                csri.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, True, False))
+                                                                receiptItems.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, True, False))
                                                             End If
                                                         Else
-                                                            csri.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, False, False))
+                                                            receiptItems.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, itemUoM, False, False))
                                                         End If
 
                                                         ItemAltered = True
@@ -759,8 +747,8 @@ Namespace AbilityScaleQBPOSAddon
                                                         ' With no weight, the line is removed. The message
                                                         ' is shown only while at least one worker is still
                                                         ' live (RWCurrent > 0).
-                                                        csri.DeleteItem(csri.SelectedItem)
-                                                        If CInt(RWCurrent) > 0 Then
+                                                        receiptItems.DeleteItem(receiptItems.SelectedItem)
+                                                        If RWCurrent > 0 Then
                                                             _service.ShowMessage("No weight was received from the scale. Item was removed from the receipt.")
                                                             WriteErrorLog(" --- QBPOSAddon.EditReceiptState.ReceiptItemCountChanged(No weight) --- ")
                                                         End If
@@ -778,8 +766,8 @@ Namespace AbilityScaleQBPOSAddon
 
                                         ElseIf ItemAltered AndAlso InStr(itemDesc, "*W", vbTextCompare) Then
                                             'reset item back to original state so we can handle possibly large number of move button pushes.
-                                            csri.SelectedItem.SetFieldString("Desc2", itemDesc.Replace(" *W", String.Empty))
-                                            csri.SelectedItem.SetFieldString("Qty", "0")
+                                            receiptItems.SelectedItem.SetFieldString("Desc2", itemDesc.Replace(" *W", String.Empty))
+                                            receiptItems.SelectedItem.SetFieldString("Qty", "0")
                                             ItemAltered = False
                                         End If
                                     End If

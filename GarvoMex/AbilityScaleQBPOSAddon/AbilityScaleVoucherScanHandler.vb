@@ -23,7 +23,7 @@ Public Class AbilityScaleVoucherScanHandler
         _Vouchersubscription = _whenScanHandled.SelectMany(Function(ScanedInfo) voucherChanged.Take(1), Function(ScanedInfo As ScannedItemInfo, entity As IPOSEntity) Tuple.Create(Of ScannedItemInfo, IPOSEntity)(ScanedInfo, entity)).Do(AddressOf UpdateQuantity).Subscribe()
     End Sub
     Public Function HandleScan(scan As String) As String Implements IScanHandler.HandleScan
-        Dim HauntedHandle As Boolean = False
+        Dim isTruckTicket As Boolean = False
         Dim Data As ScannedItemInfo = Nothing
         If APP_Globals.IntegratedScaleLicenseIsValid = False Or APP_Config.getAppSetting("EnableRandomWeight") = False Then
             If APP_Config.getAppSetting("DebugMode") Then APP_Common.WriteLog("AbilityScaleVoucherScanHandler.HandleScan() --- Scan handler is disabled", APP_Common.POSLoggerSeverity.Debug)
@@ -44,7 +44,7 @@ Public Class AbilityScaleVoucherScanHandler
             ' to ParseRandomWeightBarcode.
             If Mid(scan, 1, 1).ToLower = "t" Then
                 If APP_Config.getAppSetting("AllowScrapFunctions") Then
-                    HauntedHandle = APP_Common.ParseTruckBarcode(scan, _service, "BillToCustSID", "Comments")
+                    isTruckTicket = APP_Common.ParseTruckBarcode(scan, _service, "BillToCustSID", "Comments")
                 Else
                     _service.ShowMessage("Integrated Scale doesnt seem to be configured to use truck functions at this time, Please contact Contoso Systems")
                 End If
@@ -56,7 +56,7 @@ Public Class AbilityScaleVoucherScanHandler
         End Try
         ' A handled truck ticket returns empty. Any other scan that did not decode passes through.
         If Data Is Nothing OrElse Data.itemUPC = String.Empty Then
-            If HauntedHandle Then Return String.Empty
+            If isTruckTicket Then Return String.Empty
             Return scan
         End If
 
@@ -81,8 +81,8 @@ Public Class AbilityScaleVoucherScanHandler
     Private Sub UpdateQuantity(data As Tuple(Of ScannedItemInfo, IPOSEntity))
         ' Unlike receipts, the fourth field name is not fixed. It comes from the
         ' VoucherFieldUsedToCalcQty setting.
-        Dim NewTagField = APP_Config.getAppSetting("VoucherFieldUsedToCalcQty")
-        APP_Common.UpdateDocumentQuantities(APP_Common.QBPOSDocumentType.Voucher, data, _service, "ItmRcvd", "ExtCost", "VouItmCost", NewTagField)
+        Dim VouchQtyCol = APP_Config.getAppSetting("VoucherFieldUsedToCalcQty")
+        APP_Common.UpdateDocumentQuantities(APP_Common.QBPOSDocumentType.Voucher, data, _service, "ItmRcvd", "ExtCost", "VouItmCost", VouchQtyCol)
     End Sub
 
     Protected Overrides Sub Finalize()

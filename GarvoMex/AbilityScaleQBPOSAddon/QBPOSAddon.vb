@@ -293,11 +293,11 @@ Public Class AbilityScaleScrapSelectTruckAndItem
                     ' other setting overwrites it.
                     If Not CStr(getAppSetting("TruckScaleMode")) = "Mixed" Then _gTruckScaleMode = getAppSetting("TruckScaleMode")
                     If _gTruckScaleMode = "Selling" Then
-                        CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}" & "Time In: {2}{0}Truck Weight: {3}{0}Weight Out: {4}{0}*/{5}", vbNewLine, gPromptedTareValue.UniqueLookLookUp, tmpTimeIn, gPromptedTareValue.TareValue, stableWeight, tmpComment))
+                        CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}" & "Time In: {2}{0}Truck Weight: {3}{0}Weight Out: {4}{0}*/{5}", vbNewLine, gPromptedTareValue.UniqueLookUp, tmpTimeIn, gPromptedTareValue.TareValue, stableWeight, tmpComment))
                     ElseIf _gTruckScaleMode = "ReceivingNoTare" Then
-                        CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}" & "Time In: {2}{0}Truck Weight: 0{0}Weight In: {3}{0}*/{4}", vbNewLine, gPromptedTareValue.UniqueLookLookUp, tmpTimeIn, stableWeight, tmpComment))
+                        CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}" & "Time In: {2}{0}Truck Weight: 0{0}Weight In: {3}{0}*/{4}", vbNewLine, gPromptedTareValue.UniqueLookUp, tmpTimeIn, stableWeight, tmpComment))
                     Else
-                        CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}" & "Time In: {2}{0}Truck Weight: {3}{0}Weight In: {4}{0}*/{5}", vbNewLine, gPromptedTareValue.UniqueLookLookUp, tmpTimeIn, gPromptedTareValue.TareValue, stableWeight, tmpComment))
+                        CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}" & "Time In: {2}{0}Truck Weight: {3}{0}Weight In: {4}{0}*/{5}", vbNewLine, gPromptedTareValue.UniqueLookUp, tmpTimeIn, gPromptedTareValue.TareValue, stableWeight, tmpComment))
                     End If
                 End If
                 Dim tmpItemList As String

@@ -12,7 +12,6 @@ Imports System.Drawing.Imaging
 Imports System.Windows
 Imports System.Reactive.Linq
 Imports System.Reactive.Subjects
-Imports GarvoMex.AbilityScaleQBPOSAddon.APP_Common
 
 Namespace AbilityScaleQBPOSAddon
     <Export(GetType(IAccessPoint)), AccessPointMetadata(Area:=POSArea.Inventory, AccessPoint:=POSAccessPoint.Item)>

@@ -29,8 +29,6 @@ Namespace Intuit.RSG.AddonContracts
     Public Enum POSSchemaType
         SalesReceipt
         Voucher
-        ' The same document as SalesReceipt, under the name some callers use.
-        Receipt = SalesReceipt
     End Enum
 
     ''' <summary>A command button that the host shows at its access point.</summary>
