@@ -38,7 +38,7 @@ Public Class ZenlenixScaleReceiptScanHandler
     End Sub
     Public Function HandleScan(scan As String) As String Implements IScanHandler.HandleScan
         Try
-            Dim isHauntedHayrideTicket As Boolean = False
+            Dim isTruckTicket As Boolean = False
             Dim parsedInfo As ScannedItemInfo = Nothing
 
             ' When disabled, the scan is returned unchanged for the host to handle as usual.
@@ -55,7 +55,7 @@ Public Class ZenlenixScaleReceiptScanHandler
                     parsedInfo = APP_Common.ParseRandomWeightBarcode(APP_Common.QBPOSDocumentType.SalesReceipt, scan)
                 Else
                     If APP_Config.getAppSetting("AllowScrapFunctions") Then
-                        isHauntedHayrideTicket = APP_Common.ParseTruckBarcode(scan, _service, "BillToCustSID", "Comments")
+                        isTruckTicket = APP_Common.ParseTruckBarcode(scan, _service, "BillToCustSID", "Comments")
                     Else
                         _service.ShowMessage("Zenlenix Scale doesnt seem to be configured to use truck functions at this time, Please contact Zenlenix Business")
                     End If
@@ -69,7 +69,7 @@ Public Class ZenlenixScaleReceiptScanHandler
             ' A truck ticket returns an empty string because it is handled by
             ' ParseTruckBarcode. Any other scan that could not be parsed goes back unchanged.
             If parsedInfo Is Nothing OrElse parsedInfo.itemUPC = String.Empty Then
-                If isHauntedHayrideTicket = True Then
+                If isTruckTicket = True Then
                     APP_Common.WriteLog("ZenlenixScaleReceiptScanHandler.HandleScan() --- Haunted Handle return Empty", APP_Common.POSLoggerSeverity.Debug)
                     Return String.Empty
                 Else
@@ -123,13 +123,7 @@ Public Class ZenlenixScaleReceiptScanHandler
     ''' </summary>
     Private Sub UpdateQuantity(data As Tuple(Of ScannedItemInfo, IPOSEntity))
         Try
-            Dim QtyFieldName As String = "Qty"
-            Dim AmtFieldName As String = "ExtPrc"
-            Dim PrcFieldName As String = "InvcItemPrc"
-            Dim MrpFieldName As String = "QBPrc1"
-
-
-            APP_Common.UpdateDocumentQuantities(APP_Common.QBPOSDocumentType.SalesReceipt, data, _service, QtyFieldName, AmtFieldName, PrcFieldName, MrpFieldName)
+            APP_Common.UpdateDocumentQuantities(APP_Common.QBPOSDocumentType.SalesReceipt, data, _service, "Qty", "ExtPrc", "InvcItemPrc", "QBPrc1")
 
         Catch ex As Exception
             APP_Common.WriteLog("ZenlenixScaleReceiptScanHandler.UpdateQuantity() --- " & ex.Message, APP_Common.POSLoggerSeverity.Error)
@@ -167,7 +161,7 @@ Public Class ZenlenixScaleVoucherScanHandler
         _Vouchersubscription = changedItems.Do(AddressOf UpdateQuantity).Subscribe()
     End Sub
     Public Function HandleScan(scan As String) As String Implements IScanHandler.HandleScan
-        Dim isHauntedHayrideTicket As Boolean = False
+        Dim isTruckTicket As Boolean = False
         Dim parsedInfo As ScannedItemInfo = Nothing
 
         If APP_Globals.IntegratedScaleLicenseIsValid = False Or APP_Config.getAppSetting("EnableRandomWeight") = False Then
@@ -191,7 +185,7 @@ Public Class ZenlenixScaleVoucherScanHandler
                 parsedInfo = APP_Common.ParseRandomWeightBarcode(APP_Common.QBPOSDocumentType.Voucher, scan)
             Else
                 If APP_Config.getAppSetting("AllowScrapFunctions") Then
-                    isHauntedHayrideTicket = APP_Common.ParseTruckBarcode(scan, _service, "BillToCustSID", "Comments")
+                    isTruckTicket = APP_Common.ParseTruckBarcode(scan, _service, "BillToCustSID", "Comments")
                 Else
                     _service.ShowMessage("Zenlenix Scale doesnt seem to be configured to use truck functions at this time, Please contact Zenlenix Business")
                 End If
@@ -203,7 +197,7 @@ Public Class ZenlenixScaleVoucherScanHandler
         End Try
 
         If parsedInfo Is Nothing OrElse parsedInfo.itemUPC = String.Empty Then
-            If isHauntedHayrideTicket = True Then
+            If isTruckTicket = True Then
                 Return String.Empty
             Else
                 Return scan
