@@ -480,7 +480,7 @@ Module APP_Common
         Dim DBPath = APP_Config.getAppSetting("DBPath")
         Dim storedTareInfo As New StoredTareInfo
         Dim dbConnection As New SQLite.SQLiteConnection
-        Dim countLUM As SQLite.SQLiteCommand = Nothing
+        Dim getTrucksCmd As SQLite.SQLiteCommand = Nothing
         Dim reader As SQLite.SQLiteDataReader = Nothing
         Try
             dbConnection.ConnectionString = "Data Source=" & DBPath
@@ -496,17 +496,17 @@ Module APP_Common
             sqlOUT &= "WHERE Trucks.LicensePlate = @LicensePlate "
             sqlOUT &= "GROUP BY Trucks.UID ORDER BY TruckTares.DteRecorded, Trucks.LicensePlate COLLATE NOCASE"
 
-            countLUM = dbConnection.CreateCommand()
-            countLUM.CommandText = sqlOUT
-            countLUM.Parameters.AddWithValue("@LicensePlate", TruckID)
-            reader = countLUM.ExecuteReader()
+            getTrucksCmd = dbConnection.CreateCommand()
+            getTrucksCmd.CommandText = sqlOUT
+            getTrucksCmd.Parameters.AddWithValue("@LicensePlate", TruckID)
+            reader = getTrucksCmd.ExecuteReader()
             storedTareInfo.Clear()
             If reader.HasRows Then
                 ' Each row overwrites the previous values, so when several rows come back the last
                 ' one in ORDER BY order is kept.
                 Do While reader.Read
                     storedTareInfo.UID = reader.Item("UID")
-                    storedTareInfo.UniqueLookLookUp = reader.Item("LicensePlate")
+                    storedTareInfo.UniqueLookUp = reader.Item("LicensePlate")
                     ' A truck with no tare rows gives a NULL TareValue. Converting NULL to Double
                     ' throws, the catch logs it, and only the fields set before it are kept: UID
                     ' and plate.
@@ -522,14 +522,14 @@ Module APP_Common
                 Loop
             End If
             reader.Close()
-            countLUM.Dispose()
+            getTrucksCmd.Dispose()
             dbConnection.Close()
         Catch ex As Exception
             WriteErrorLog(Now.ToString & " --- frmPromptTare.Load() --- " & ex.Message)
         Finally
             ' Released on the error path too, for example a truck with no tare (NULL).
             If reader IsNot Nothing Then reader.Close()
-            If countLUM IsNot Nothing Then countLUM.Dispose()
+            If getTrucksCmd IsNot Nothing Then getTrucksCmd.Dispose()
             dbConnection.Dispose()
         End Try
 
@@ -712,7 +712,7 @@ Module APP_Common
 
     End Function
     Public Function FormatTextDate(ByVal incoming As Date, ByVal IncludeTime As Boolean) As String
-        Dim tmpString As String
+        Dim textDate As String
         Dim tmpYear As String
         Dim tmpMonth As String
         Dim tmpDay As String
@@ -729,9 +729,9 @@ Module APP_Common
 
         ' Always zero-padded, 24-hour and sortable. For example, 5 March at 9:07:03 gives
         ' "...-03-05 09:07:03".
-        tmpString = tmpYear & "-" & DoubleDigit(tmpMonth) & "-" & DoubleDigit(tmpDay) & " " & DoubleDigit(tmpHour) & ":" & DoubleDigit(tmpMin) & ":" & DoubleDigit(tmpSec)
+        textDate = tmpYear & "-" & DoubleDigit(tmpMonth) & "-" & DoubleDigit(tmpDay) & " " & DoubleDigit(tmpHour) & ":" & DoubleDigit(tmpMin) & ":" & DoubleDigit(tmpSec)
 
-        Return tmpString
+        Return textDate
     End Function
     Private Function DoubleDigit(ByVal incoming As String) As String
         If incoming.Length > 1 Then
@@ -792,14 +792,14 @@ Module APP_Common
 
             ' The response text is checked before parsing because the host may return a plain-text
             ' access violation message instead of XML, and LoadXml would throw on that.
-            Dim test = rProc.ProcessQBPOSXMLRequest(myRequest.ToString)
+            Dim retXML = rProc.ProcessQBPOSXMLRequest(myRequest.ToString)
 
             'qbpos bug, some versions will throw an access violation error when grabbing the company details with uom data. protect ourselves from this
-            If test.Length > 26 AndAlso test.Substring(0, 27) = "Access violation at address" Then
+            If retXML.Length > 26 AndAlso retXML.Substring(0, 27) = "Access violation at address" Then
                 determineUoMuse = False
                 rProc.ShowMessage("There is some compatibility issues with your current version of QBPOS and Ability Scale, Some features may not work correctly. Make sure you have the latest updates from Fabrikam Retail and your QBPOS Software.")
             Else
-                myXML.LoadXml(test)
+                myXML.LoadXml(retXML)
 
                 ' Units of measure count as in use only when the flag is exactly "1". A missing
                 ' element, any other value or an exception leaves the result False.
@@ -956,37 +956,36 @@ Module APP_Common
                     ' first, check to make sure there is an item selected
                     Dim tmpPOSDoc As IPOSDocumentItems = APP_Globals.CachedReceiptEntity
                     If IsNothing(tmpPOSDoc.SelectedItem) = False Then
-                        Dim tmpData As New ScaleFields
-                        tmpData = ParseScaleFieldsFromItemDescription(tmpPOSDoc.SelectedItem.GetFieldValue(Of String)("Desc2"))
-                        appliedTare.UniqueLookLookUp = tmpData.TruckID
+                        Dim ScaleFields As ScaleFields = ParseScaleFieldsFromItemDescription(tmpPOSDoc.SelectedItem.GetFieldValue(Of String)("Desc2"))
+                        appliedTare.UniqueLookUp = ScaleFields.TruckID
 
 
                         ' ----- make sure we have a truck ID at this point
-                        If tmpData.TruckID = String.Empty Then
+                        If ScaleFields.TruckID = String.Empty Then
                             ' If Desc2 has no truck ID yet, the user's typed description becomes
                             ' the truck ID.
-                            Dim InputForToday As New frmWeightPrompt("Enter a Short Truck Description.", "No Truck Selected", False)
-                            InputForToday.ShowDialog()
-                            tmpData.TruckID = InputForToday.UserResponse
-                            InputForToday.Close()
+                            Dim NewTruckName As New frmWeightPrompt("Enter a Short Truck Description.", "No Truck Selected", False)
+                            NewTruckName.ShowDialog()
+                            ScaleFields.TruckID = NewTruckName.UserResponse
+                            NewTruckName.Close()
                         End If
 
 
                         ' Only the exact string "In" records an inbound weight. Any other value
                         ' records an outbound weight.
                         If WeighInOut = "In" Then
-                            tmpData.WeightIn = ScaleWeight
-                            tmpData.TimeIn = Now.ToShortDateString & " " & Now.ToShortTimeString
+                            ScaleFields.WeightIn = ScaleWeight
+                            ScaleFields.TimeIn = Now.ToShortDateString & " " & Now.ToShortTimeString
                         Else
-                            tmpData.WeightOut = ScaleWeight
-                            tmpData.TimeOut = Now.ToShortDateString & " " & Now.ToShortTimeString
+                            ScaleFields.WeightOut = ScaleWeight
+                            ScaleFields.TimeOut = Now.ToShortDateString & " " & Now.ToShortTimeString
                         End If
 
                         Dim ItemBaseUnitOfMeasure As String = GetItemUoM(_service, tmpPOSDoc.SelectedItem.GetFieldValue(Of Int64)("ItemSID"))
-                        tmpPOSDoc.SelectedItem.SetFieldValue(Of String)("Desc2", APP_Common.FormatTruckScaleLineItemDesc(tmpData, ItemBaseUnitOfMeasure))
+                        tmpPOSDoc.SelectedItem.SetFieldValue(Of String)("Desc2", APP_Common.FormatTruckScaleLineItemDesc(ScaleFields, ItemBaseUnitOfMeasure))
                         ' Desc2 is written before Qty. Qty is the net weight converted to the
                         ' item's base unit, for example 2.5 for an item sold in tons.
-                        tmpPOSDoc.SelectedItem.SetFieldValue(Of Double)("Qty", tmpData(ItemBaseUnitOfMeasure))
+                        tmpPOSDoc.SelectedItem.SetFieldValue(Of Double)("Qty", ScaleFields.ConvertedQty(ItemBaseUnitOfMeasure))
 
                     End If
 
@@ -1002,20 +1001,20 @@ Module APP_Common
     Public Function FormatTruckScaleLineItemDesc(ByVal instScaleFields As ScaleFields, ByVal ItemBaseUnitOfMeasure As String, Optional ByVal RecordTareInDesc As Boolean = True, Optional ByVal DetailedTareInDesc As Boolean = True) As String
         Try
             Dim tmpBuilder As New StringBuilder
-            Dim ConvertedQty As Double
+            Dim qtyInBaseUoM As Double
             ' The lowercased unit is compared with the configured ton and metric ton names as they
             ' are stored, so those settings only match when written in lowercase.
             Select Case ItemBaseUnitOfMeasure.ToLower
                 Case APP_Config.getAppSetting("TonUOM")
                     ' Examples: 5000 lb gives 5000 / 2000 = 2.5 tons, or 5000 / 2204.6226218 =
                     ' 2.26796 metric tons after rounding to 5 decimals.
-                    ConvertedQty = instScaleFields.NetWeight / 2000
+                    qtyInBaseUoM = instScaleFields.NetWeight / 2000
                 Case APP_Config.getAppSetting("MetricTonUOM")
-                    ConvertedQty = instScaleFields.NetWeight / 2204.6226218
+                    qtyInBaseUoM = instScaleFields.NetWeight / 2204.6226218
                 Case Else
-                    ConvertedQty = instScaleFields.NetWeight
+                    qtyInBaseUoM = instScaleFields.NetWeight
             End Select
-            If ConvertedQty <> 0 Then ConvertedQty = Math.Round(ConvertedQty, 5)
+            If qtyInBaseUoM <> 0 Then qtyInBaseUoM = Math.Round(qtyInBaseUoM, 5)
 
             If RecordTareInDesc = True Then
                 If DetailedTareInDesc Then
@@ -1024,7 +1023,7 @@ Module APP_Common
                         ' The labels written here are the same labels
                         ' ParseScaleFieldsFromItemDescription looks for, so a description can be
                         ' read back and rewritten on the next weighing.
-                        tmpBuilder.AppendFormat("Truck ID: {1}{0}Time In: {2}{0}Weight In: {3}{0}Time Out: {4}{0}Weight Out: {5}{0}Net Weight: {8} lbs. / {6} {7}", vbNewLine, instScaleFields.TruckID, instScaleFields.TimeIn, instScaleFields.WeightIn, instScaleFields.TimeOut, instScaleFields.WeightOut, ConvertedQty, ItemBaseUnitOfMeasure, instScaleFields.NetWeight)
+                        tmpBuilder.AppendFormat("Truck ID: {1}{0}Time In: {2}{0}Weight In: {3}{0}Time Out: {4}{0}Weight Out: {5}{0}Net Weight: {8} lbs. / {6} {7}", vbNewLine, instScaleFields.TruckID, instScaleFields.TimeIn, instScaleFields.WeightIn, instScaleFields.TimeOut, instScaleFields.WeightOut, qtyInBaseUoM, ItemBaseUnitOfMeasure, instScaleFields.NetWeight)
                     Else
                         tmpBuilder.AppendFormat("Truck ID: {1}{0}Time In: {2}{0}Weight In: {3}{0}Time Out: {4}{0}Weight Out: {5}{0}Net Weight: {6} {7}", vbNewLine, instScaleFields.TruckID, instScaleFields.TimeIn, instScaleFields.WeightIn, instScaleFields.TimeOut, instScaleFields.WeightOut, instScaleFields.NetWeight, ItemBaseUnitOfMeasure)
                     End If
@@ -1060,14 +1059,14 @@ Module APP_Common
     ''' <param name="scan">Barcode scan</param>
     ''' <returns>True if the truck was found, False otherwise</returns>
     Public Function ParseTruckBarcode(ByVal scan As String, ByRef _service As IPOSService, ByVal CustomerFieldName As String, ByVal CommentsFieldName As String)
-        Dim BulkItemListID As Long = 0
+        Dim CustListID As Long = 0
         Dim ScaleWeight As Decimal
         ' The first character of the scan is dropped, and the rest is looked up as the license
         ' plate.
-        Dim truckLookUp As String = Mid(scan, 2)
+        Dim TruckID As String = Mid(scan, 2)
         ' lets find our tare value for this truck
-        gPromptedTareValue = FindTruckTare(truckLookUp)
-        BulkItemListID = gPromptedTareValue.CustomerListID
+        gPromptedTareValue = FindTruckTare(TruckID)
+        CustListID = gPromptedTareValue.CustomerListID
 
         ' UID 0 means no truck row matched the plate. The function returns True whenever a truck
         ' is found, even if it has no customer or no tare is selected later.
@@ -1075,44 +1074,41 @@ Module APP_Common
 
             ParseTruckBarcode = True 'Truck ID found, so stop processing.
 
-            If BulkItemListID = 0 Then 'Make sure the truck is attached to a customer
+            If CustListID = 0 Then 'Make sure the truck is attached to a customer
                 _service.ShowMessage("The Truck you have scanned isn't tied to a Customer yet or doesnt exist, use the truck with a customer first before using the scan.")
             Else
-                Dim bulkItemID As String = LookupCustomerIDFromSID(_service, BulkItemListID)
+                Dim CustomerID As String = LookupCustomerIDFromSID(_service, CustListID)
                 ' ------------ wait here for up to 30 seconds for our last item in the list to appear
                 ' ------------ This is just doing extra to prevent an error from seemingly random times when a truck item
                 ' ------------- is added after the customer item is added
 
-                ' ----------------------------------------------------------------------------------------------------
-                ' --------------------------- Added this change in build 1.1.1.10 - PRE-ENGINE UPGRADE
-                ' ----------------------------------------------------------------------------------------------------
                 '********************************************** Changes to prevent a bulk item from being failed to be added
                 ' do we have a document? If not, theres nothing to do
-                Dim CachedLastCustomerSID As Long = 0
+                Dim cacheAttachedCustomerListID As Long = 0
                 If APP_Globals.CachedReceiptEntity Is Nothing = False Then
-                    CachedLastCustomerSID = APP_Globals.CachedReceiptEntity.GetFieldValue(Of Int64)(CustomerFieldName)
+                    cacheAttachedCustomerListID = APP_Globals.CachedReceiptEntity.GetFieldValue(Of Int64)(CustomerFieldName)
                     Dim CustomerItem As IPOSDocumentItems = APP_Globals.CachedReceiptEntity
-                    CustomerItem.AddItem(bulkItemID)
+                    CustomerItem.AddItem(CustomerID)
                     ' Hold Execution here
 
-                    Dim timeoutat As DateTime = Now
-                    Dim OutLoopWaitTimer As DateTime = Now
-                    Dim OutLoopDictator As Long = 0
+                    Dim StartTime As DateTime = Now
+                    Dim trackingTime As DateTime = Now
+                    Dim trackingTicks As Long = 0
                     ' The bulk item is added by the customer's CustomerID. This loop then waits
                     ' until the receipt's customer field reads the truck's CustomerListID. It
                     ' re-reads every 100 ms and gives up after 30 seconds, and DoEvents keeps the
                     ' host UI processing while it waits.
-                    Do Until BulkItemListID = CachedLastCustomerSID
+                    Do Until CustListID = cacheAttachedCustomerListID
                         Application.DoEvents()
-                        If OutLoopWaitTimer.AddMilliseconds(100) < Now Then
+                        If trackingTime.AddMilliseconds(100) < Now Then
                             ' get a new read on the cached last customer item
                             ' if one is found and it matches the bulkitemID , we're done
-                            CachedLastCustomerSID = APP_Globals.CachedReceiptEntity.GetFieldValue(Of Int64)(CustomerFieldName)
-                            OutLoopWaitTimer = Now
-                            OutLoopDictator += 1
+                            cacheAttachedCustomerListID = APP_Globals.CachedReceiptEntity.GetFieldValue(Of Int64)(CustomerFieldName)
+                            trackingTime = Now
+                            trackingTicks += 1
                         End If
                         ' we're going to wait no longer then 30 seconds for this to trigger.
-                        If timeoutat.AddSeconds(30) < Now Then Exit Do
+                        If StartTime.AddSeconds(30) < Now Then Exit Do
                     Loop
                 Else
                     ' shouldnt be hit -- means we didnt add a customer sale making it so we can add a bulk item sale
@@ -1123,9 +1119,9 @@ Module APP_Common
                 ' --------------------- Show the appropriate window (Stored tares or Capture Tares)
                 Dim inputForm As frmStoredTares
                 If CBool(APP_Config.getAppSetting("AllowManualTares")) = True Then   'Allow manual entry of tares
-                    inputForm = New frmStoredTares("SelectAdd", BulkItemListID, truckLookUp)
+                    inputForm = New frmStoredTares("SelectAdd", CustListID, TruckID)
                 Else
-                    inputForm = New frmStoredTares("Select", BulkItemListID, truckLookUp)
+                    inputForm = New frmStoredTares("Select", CustListID, TruckID)
                 End If
                 Display.CenterByHWND(POShandle, inputForm, False, 0)
                 inputForm.ShowDialog()
@@ -1156,15 +1152,15 @@ Module APP_Common
                     ' "Selling" records Weight Out and "ReceivingNoTare" records a truck weight of
                     ' 0. Every other mode records Weight In against the stored tare.
                     If _gTruckScaleMode = "Selling" Then
-                        APP_Globals.CachedReceiptEntity.SetFieldString(CommentsFieldName, $"/*{vbNewLine}Truck ID: {gPromptedTareValue.UniqueLookLookUp}{vbNewLine}Time In: {tmpTimeString}{vbNewLine}Truck Weight: {gPromptedTareValue.TareValue}{vbNewLine}Weight Out: {ScaleWeight}{vbNewLine}*/{oldComments}")
+                        APP_Globals.CachedReceiptEntity.SetFieldString(CommentsFieldName, $"/*{vbNewLine}Truck ID: {gPromptedTareValue.UniqueLookUp}{vbNewLine}Time In: {tmpTimeString}{vbNewLine}Truck Weight: {gPromptedTareValue.TareValue}{vbNewLine}Weight Out: {ScaleWeight}{vbNewLine}*/{oldComments}")
                     ElseIf _gTruckScaleMode = "ReceivingNoTare" Then
-                        APP_Globals.CachedReceiptEntity.SetFieldString(CommentsFieldName, $"/*{vbNewLine}Truck ID: {gPromptedTareValue.UniqueLookLookUp}{vbNewLine}Time In: {tmpTimeString}{vbNewLine}Truck Weight: 0{vbNewLine}Weight In: {ScaleWeight}{vbNewLine}*/{oldComments}")
+                        APP_Globals.CachedReceiptEntity.SetFieldString(CommentsFieldName, $"/*{vbNewLine}Truck ID: {gPromptedTareValue.UniqueLookUp}{vbNewLine}Time In: {tmpTimeString}{vbNewLine}Truck Weight: 0{vbNewLine}Weight In: {ScaleWeight}{vbNewLine}*/{oldComments}")
                     Else
-                        APP_Globals.CachedReceiptEntity.SetFieldString(CommentsFieldName, $"/*{vbNewLine}Truck ID: {gPromptedTareValue.UniqueLookLookUp}{vbNewLine}Time In: {tmpTimeString}{vbNewLine}Truck Weight: {gPromptedTareValue.TareValue}{vbNewLine}Weight In: {ScaleWeight}{vbNewLine}*/{oldComments}")
+                        APP_Globals.CachedReceiptEntity.SetFieldString(CommentsFieldName, $"/*{vbNewLine}Truck ID: {gPromptedTareValue.UniqueLookUp}{vbNewLine}Time In: {tmpTimeString}{vbNewLine}Truck Weight: {gPromptedTareValue.TareValue}{vbNewLine}Weight In: {ScaleWeight}{vbNewLine}*/{oldComments}")
                     End If
 
                     ' ------- for every listID found in out bulk item list, add 1 of it to our sale
-                    Dim ScrapList As String = GetCustomerBulkItemItemList(BulkItemListID, _service)
+                    Dim ScrapList As String = GetCustomerBulkItemItemList(CustListID, _service)
                     ' The scrap list is comma separated, and entries that are not numeric are
                     ' skipped. After each add, the loop sleeps and then waits for the receipt
                     ' worker flag to clear before adding the next item, so items are added one at
@@ -1194,17 +1190,17 @@ Module APP_Common
         Dim returnValue As ScannedItemInfo 'Return ScannedItemInfo object
 
         Dim tmpString As String
-        Dim WeightPriceSetting As String 'ThreeDecimalPlaceRandomWeight or VoucherThreeDecimalPlaceRandomWeight
-        Dim ThreeDecimalSetting As String 'TagsContainWeight or VoucherTagsContainWeight
+        Dim ThreeDecimalPlaceRandomWeightField As String 'ThreeDecimalPlaceRandomWeight or VoucherThreeDecimalPlaceRandomWeight
+        Dim RandomWeightWeightField As String 'TagsContainWeight or VoucherTagsContainWeight
         Try
 
             'Set some things based on what type of initial document/transaction is active.
             If DocumentType = QBPOSDocumentType.SalesReceipt Then
-                WeightPriceSetting = "ThreeDecimalPlaceRandomWeight"
-                ThreeDecimalSetting = "TagsContainWeight"
+                ThreeDecimalPlaceRandomWeightField = "ThreeDecimalPlaceRandomWeight"
+                RandomWeightWeightField = "TagsContainWeight"
             Else
-                WeightPriceSetting = "VoucherThreeDecimalPlaceRandomWeight"
-                ThreeDecimalSetting = "VoucherTagsContainWeight"
+                ThreeDecimalPlaceRandomWeightField = "VoucherThreeDecimalPlaceRandomWeight"
+                RandomWeightWeightField = "VoucherTagsContainWeight"
             End If
 
 
@@ -1271,13 +1267,13 @@ Module APP_Common
                         ' The tag-content setting is compared as the strings "True", "False" and
                         ' "None". Any other value leaves scanType unset and reads no weight or
                         ' price.
-                        If APP_Config.getAppSetting(ThreeDecimalSetting) = "True" Then  'Tags contain weight
+                        If APP_Config.getAppSetting(RandomWeightWeightField) = "True" Then  'Tags contain weight
                             returnValue.scanType = ScannedItemInfo.scanInputTypes.RandomWeightWithWeight
                             'Check to see if store uses 3 or 2 decimals in pricing of random weight items.
                             Dim tmpDivisor As Decimal
                             ' The weight divisor is 1000 when the three-decimal setting is on,
                             ' otherwise 100. Example: value "1234" gives 1.234 or 12.34.
-                            If APP_Config.getAppSetting(WeightPriceSetting) = True Then
+                            If APP_Config.getAppSetting(ThreeDecimalPlaceRandomWeightField) = True Then
                                 tmpDivisor = 1000
                             Else
                                 tmpDivisor = 100
@@ -1287,7 +1283,7 @@ Module APP_Common
                             Else
                                 returnValue.unitWeight = CDbl(CDec(Mid(tmpString, 8, 4)) / tmpDivisor)  '4 digit total price
                             End If
-                        ElseIf APP_Config.getAppSetting(ThreeDecimalSetting) = "False" Then
+                        ElseIf APP_Config.getAppSetting(RandomWeightWeightField) = "False" Then
                             returnValue.scanType = ScannedItemInfo.scanInputTypes.RandomWeightWithTotalPrice
                             If UseExpandedTotalPrice Then
                                 ' Total prices always have two decimals. Example: "212345012349"
@@ -1296,7 +1292,7 @@ Module APP_Common
                             Else
                                 returnValue.totalPrice = CDbl(CDec(Mid(tmpString, 8, 4)) / 100)  '4 digit total price
                             End If
-                        ElseIf APP_Config.getAppSetting(ThreeDecimalSetting) = "None" Then
+                        ElseIf APP_Config.getAppSetting(RandomWeightWeightField) = "None" Then
                             returnValue.scanType = ScannedItemInfo.scanInputTypes.RandomWeightItemOnly
                         End If
                     Else
@@ -1315,11 +1311,11 @@ Module APP_Common
                         Else
                             returnValue.itemUPC = Mid(tmpString, 3, 5)  '5 digit UPC followed by P
                         End If
-                        If APP_Config.getAppSetting(ThreeDecimalSetting) = "True" Then  'Tags contain weight
+                        If APP_Config.getAppSetting(RandomWeightWeightField) = "True" Then  'Tags contain weight
                             returnValue.scanType = ScannedItemInfo.scanInputTypes.RandomWeightWithWeight
                             'Check to see if store uses 3 or 2 decimals in pricing of random weight items.
                             Dim tmpDivisor As Decimal
-                            If APP_Config.getAppSetting(WeightPriceSetting) = True Then
+                            If APP_Config.getAppSetting(ThreeDecimalPlaceRandomWeightField) = True Then
                                 tmpDivisor = 1000
                             Else
                                 tmpDivisor = 100
@@ -1329,14 +1325,14 @@ Module APP_Common
                             Else
                                 returnValue.unitWeight = CDbl(CDec(Mid(tmpString, 9, 4)) / tmpDivisor)  '4 digit total price
                             End If
-                        ElseIf APP_Config.getAppSetting(ThreeDecimalSetting) = "False" Then
+                        ElseIf APP_Config.getAppSetting(RandomWeightWeightField) = "False" Then
                             returnValue.scanType = ScannedItemInfo.scanInputTypes.RandomWeightWithTotalPrice
                             If UseExpandedTotalPrice Then
                                 returnValue.totalPrice = CDbl(CDec(Mid(tmpString, 8, 5)) / 100)  '5 digit total price
                             Else
                                 returnValue.totalPrice = CDbl(CDec(Mid(tmpString, 9, 4)) / 100)  '4 digit total price
                             End If
-                        ElseIf APP_Config.getAppSetting(ThreeDecimalSetting) = "None" Then
+                        ElseIf APP_Config.getAppSetting(RandomWeightWeightField) = "None" Then
                             returnValue.scanType = ScannedItemInfo.scanInputTypes.RandomWeightItemOnly
                         End If
                     Else
@@ -1353,7 +1349,7 @@ Module APP_Common
                         returnValue.itemUPC = Mid(tmpString, 7, 3)
                         'Check to see if store uses 3 or 2 decimals in pricing of random weight items.
                         Dim tmpDivisor As Decimal
-                        If APP_Config.getAppSetting(WeightPriceSetting) = True Then
+                        If APP_Config.getAppSetting(ThreeDecimalPlaceRandomWeightField) = True Then
                             tmpDivisor = 1000
                         Else
                             tmpDivisor = 100
@@ -1374,18 +1370,18 @@ Module APP_Common
                         returnValue = New ScannedItemInfo
                         returnValue.scanType = ScannedItemInfo.scanInputTypes.Custom_Weight_Date_LotNumber
                         returnValue.itemUPC = Mid(tmpString, 3, 5)  '5 digit UPC followed by P
-                        If APP_Config.getAppSetting(ThreeDecimalSetting) = "True" Then  'Tags contain weight
+                        If APP_Config.getAppSetting(RandomWeightWeightField) = "True" Then  'Tags contain weight
                             'Check to see if store uses 3 or 2 decimals in pricing of random weight items.
                             Dim tmpDivisor As Decimal
-                            If APP_Config.getAppSetting(WeightPriceSetting) = True Then
+                            If APP_Config.getAppSetting(ThreeDecimalPlaceRandomWeightField) = True Then
                                 tmpDivisor = 1000
                             Else
                                 tmpDivisor = 100
                             End If
                             returnValue.unitWeight = CDbl(CDec(Mid(tmpString, 8, 5)) / tmpDivisor)  '5 digit total weight
-                        ElseIf APP_Config.getAppSetting(ThreeDecimalSetting) = "False" Then
+                        ElseIf APP_Config.getAppSetting(RandomWeightWeightField) = "False" Then
                             returnValue.totalPrice = CDbl(CDec(Mid(tmpString, 8, 5)) / 100)  '5 digit total price
-                        ElseIf APP_Config.getAppSetting(ThreeDecimalSetting) = "None" Then
+                        ElseIf APP_Config.getAppSetting(RandomWeightWeightField) = "None" Then
                             returnValue.scanType = ScannedItemInfo.scanInputTypes.RandomWeightItemOnly
                         End If
                         ' The six digits are joined as "aa/bb/cc" and parsed by CDate using the
@@ -1602,7 +1598,7 @@ Module APP_Common
 
 
                 ' Turns the discount percent into a multiplier. Example: 10 gives 0.90.
-                Dim executionPercent As Double = 1 - (data.Item2.GetFieldValue(Of Double)("DiscPrc") / 100)
+                Dim multiplier As Double = 1 - (data.Item2.GetFieldValue(Of Double)("DiscPrc") / 100)
 
                 'Try to match with UPC or ALU.
                 Dim upc = ReceiptItem.SelectedItem.GetFieldValue(Of String)("UPC")
@@ -1633,7 +1629,7 @@ Module APP_Common
                             ' CalculateOrginalQty returns 1 when the price is zero. In that case
                             ' the tag total is written as the line amount instead of a quantity.
                             If ReceiptItem.SelectedItem.GetFieldValue(Of Double)("QBPrc1") = 0 And newQty = 1 Then
-                                ReceiptItem.SelectedItem.SetFieldValue(Of Double)(AmountFieldName, data.Item1.totalPrice * executionPercent)
+                                ReceiptItem.SelectedItem.SetFieldValue(Of Double)(AmountFieldName, data.Item1.totalPrice * multiplier)
                             Else
                                 'Calc Qty Here
                                 ReceiptItem.SelectedItem.SetFieldValue(Of Decimal)(QtyFieldName, newQty)
@@ -1645,19 +1641,19 @@ Module APP_Common
                                     ' currency, so differences below a cent leave the amount
                                     ' alone. Example: a 10.70 tag with 0.07 tax and no discount
                                     ' gives 10.00.
-                                    If CDbl(FormatCurrency(data.Item1.totalPrice / CDbl(1 + TaxPercent) * executionPercent)) <> ReceiptItem.SelectedItem.GetFieldValue(Of Double)(ExtAmountFieldName) Then
-                                        ReceiptItem.SelectedItem.SetFieldValue(Of Double)(ExtAmountFieldName, data.Item1.totalPrice / CDbl(1 + TaxPercent) * executionPercent)
+                                    If CDbl(FormatCurrency(data.Item1.totalPrice / CDbl(1 + TaxPercent) * multiplier)) <> ReceiptItem.SelectedItem.GetFieldValue(Of Double)(ExtAmountFieldName) Then
+                                        ReceiptItem.SelectedItem.SetFieldValue(Of Double)(ExtAmountFieldName, data.Item1.totalPrice / CDbl(1 + TaxPercent) * multiplier)
                                     End If
                                 Else
-                                    If CDbl(FormatCurrency(data.Item1.totalPrice * executionPercent)) <> ReceiptItem.SelectedItem.GetFieldValue(Of Double)(ExtAmountFieldName) Then
-                                        ReceiptItem.SelectedItem.SetFieldValue(Of Double)(ExtAmountFieldName, data.Item1.totalPrice * executionPercent)
+                                    If CDbl(FormatCurrency(data.Item1.totalPrice * multiplier)) <> ReceiptItem.SelectedItem.GetFieldValue(Of Double)(ExtAmountFieldName) Then
+                                        ReceiptItem.SelectedItem.SetFieldValue(Of Double)(ExtAmountFieldName, data.Item1.totalPrice * multiplier)
                                     End If
                                 End If
 
                                 ReceiptItem.SelectedItem.SetFieldValue(Of String)("Desc2", tmpNewDescription)
                             End If
                         Else
-                            ReceiptItem.SelectedItem.SetFieldValue(Of Double)(AmountFieldName, data.Item1.totalPrice * executionPercent)
+                            ReceiptItem.SelectedItem.SetFieldValue(Of Double)(AmountFieldName, data.Item1.totalPrice * multiplier)
 
                             ReceiptItem.SelectedItem.SetFieldValue(Of String)("Desc2", tmpNewDescription)
                         End If
@@ -1692,7 +1688,7 @@ Module APP_Common
                         'Update the item on the receipt
                         'Set the qty to the net weight and the amount to the unit price
                         ReceiptItem.SelectedItem.SetFieldValue(Of Double)(QtyFieldName, data.Item1.unitWeight)
-                        ReceiptItem.SelectedItem.SetFieldValue(Of Double)(AmountFieldName, data.Item1.unitPrice * executionPercent)
+                        ReceiptItem.SelectedItem.SetFieldValue(Of Double)(AmountFieldName, data.Item1.unitPrice * multiplier)
                         ReceiptItem.SelectedItem.SetFieldValue(Of String)("Desc2", tmpNewDescription)
 
                         'Change the UOM if the Unit Of Measure Code is greater than 0
@@ -1727,12 +1723,12 @@ Module APP_Common
                         End If
                         If CBool(APP_Config.getAppSetting(PriceEnforcementData)) = True Then
                             If CBool(APP_Config.getAppSetting(TagsIncludeTaxData)) = True Then
-                                If (CDbl(FormatCurrency(data.Item1.totalPrice / CDbl(1 + TaxPercent) * executionPercent)) <> ReceiptItem.SelectedItem.GetFieldValue(Of Double)(ExtAmountFieldName)) Then
-                                    ReceiptItem.SelectedItem.SetFieldValue(Of Double)(ExtAmountFieldName, data.Item1.totalPrice / CDbl(1 + TaxPercent) * executionPercent)
+                                If (CDbl(FormatCurrency(data.Item1.totalPrice / CDbl(1 + TaxPercent) * multiplier)) <> ReceiptItem.SelectedItem.GetFieldValue(Of Double)(ExtAmountFieldName)) Then
+                                    ReceiptItem.SelectedItem.SetFieldValue(Of Double)(ExtAmountFieldName, data.Item1.totalPrice / CDbl(1 + TaxPercent) * multiplier)
                                 End If
                             Else
-                                If CDbl(FormatCurrency(data.Item1.totalPrice * executionPercent)) <> ReceiptItem.SelectedItem.GetFieldValue(Of Double)(ExtAmountFieldName) Then
-                                    ReceiptItem.SelectedItem.SetFieldValue(Of Double)(ExtAmountFieldName, data.Item1.totalPrice * executionPercent)
+                                If CDbl(FormatCurrency(data.Item1.totalPrice * multiplier)) <> ReceiptItem.SelectedItem.GetFieldValue(Of Double)(ExtAmountFieldName) Then
+                                    ReceiptItem.SelectedItem.SetFieldValue(Of Double)(ExtAmountFieldName, data.Item1.totalPrice * multiplier)
                                 End If
                             End If
                         End If
@@ -1808,12 +1804,12 @@ Module APP_Common
             sbQuery.Append("</ItemInventoryQueryRq></QBPOSXMLMsgsRq></QBPOSXML>")
 
             ' Query inventory database for the inventory item
-            Dim RetPOS As String = _service.ProcessQBPOSXMLRequest(sbQuery.ToString)
+            Dim itemInven As String = _service.ProcessQBPOSXMLRequest(sbQuery.ToString)
 
-            xmlItemDoc.LoadXml(RetPOS)
-            Dim LUMnodes As Xml.XmlNodeList = xmlItemDoc.SelectNodes("//QBPOSXML/QBPOSXMLMsgsRs/ItemInventoryQueryRs/ItemInventoryRet") 'Evaluate the list of items found in the Item datafile
-            If LUMnodes.Count > 0 Then
-                For Each nodeLUM As Xml.XmlNode In LUMnodes 'For each item found
+            xmlItemDoc.LoadXml(itemInven)
+            Dim itemInvens As Xml.XmlNodeList = xmlItemDoc.SelectNodes("//QBPOSXML/QBPOSXMLMsgsRs/ItemInventoryQueryRs/ItemInventoryRet") 'Evaluate the list of items found in the Item datafile
+            If itemInvens.Count > 0 Then
+                For Each nodeLUM As Xml.XmlNode In itemInvens 'For each item found
 
 
                     ' 1 is the base unit and 2 to 4 are UnitOfMeasure1 to 3. Any other index
@@ -1855,12 +1851,12 @@ Module APP_Common
             sbQuery.Append("</ItemInventoryQueryRq></QBPOSXMLMsgsRq></QBPOSXML>")
 
             ' Query inventory database for the inventory item
-            Dim RetPOS As String = _service.ProcessQBPOSXMLRequest(sbQuery.ToString)
+            Dim itemInven As String = _service.ProcessQBPOSXMLRequest(sbQuery.ToString)
 
-            xmlItemDoc.LoadXml(RetPOS)
-            Dim LUMnodes As Xml.XmlNodeList = xmlItemDoc.SelectNodes("//QBPOSXML/QBPOSXMLMsgsRs/ItemInventoryQueryRs/ItemInventoryRet") 'Evaluate the list of items found in the Item datafile
-            If LUMnodes.Count > 0 Then
-                For Each tmpNode As Xml.XmlNode In LUMnodes 'For each item found
+            xmlItemDoc.LoadXml(itemInven)
+            Dim itemInvens As Xml.XmlNodeList = xmlItemDoc.SelectNodes("//QBPOSXML/QBPOSXMLMsgsRs/ItemInventoryQueryRs/ItemInventoryRet") 'Evaluate the list of items found in the Item datafile
+            If itemInvens.Count > 0 Then
+                For Each tmpNode As Xml.XmlNode In itemInvens 'For each item found
 
                     returnvalue += 1
 
@@ -1886,7 +1882,7 @@ Module APP_Common
         Private _UID As Long
         Private _TareValue As Double
         Private _TareDescription As String
-        Private _UniqueLookLookUp As String
+        Private _UniqueLookUp As String
         Private _CustomerListID As Long
         Private _TareRecordedDate As Date
         Private _AllowAutoUpdate As Boolean
@@ -1925,12 +1921,12 @@ Module APP_Common
                 _TareRecordedDate = value
             End Set
         End Property
-        Public Property UniqueLookLookUp As String
+        Public Property UniqueLookUp As String
             Get
-                Return _UniqueLookLookUp
+                Return _UniqueLookUp
             End Get
             Set(value As String)
-                _UniqueLookLookUp = value
+                _UniqueLookUp = value
             End Set
         End Property
         Public Property TareDescription As String
@@ -1965,7 +1961,7 @@ Module APP_Common
         Public Sub Clear()
             _UID = 0
             _TareDescription = String.Empty
-            _UniqueLookLookUp = String.Empty
+            _UniqueLookUp = String.Empty
             _TareRecordedDate = Nothing
             _TareValue = 0
             _AllowAutoUpdate = False

@@ -49,12 +49,12 @@ Public Class AbilityScaleReceiptWorker
 
                 If CBool(getAppSetting("EnableRandomWeight")) Or CBool(getAppSetting("EnableScale")) Then
                     'Receipt WhenDocumentChanged observable
-                    Me._WhenSalesReceiptChanged = service.WhenDocumentChanged.Where(Function(x) x.SchemaType = POSSchemaType.Receipt).Subscribe(AddressOf ReceiptItemCountChanged)
+                    Me._WhenSalesReceiptChanged = service.WhenDocumentChanged.Where(Function(x) x.SchemaType = POSSchemaType.SalesReceipt).Subscribe(AddressOf ReceiptItemCountChanged)
                 End If
 
                 If getAppSetting("EnableScale") Then
 
-                    Dim tender = service.WhenDocumentChanged.Where(Function(x) x.SchemaType = POSSchemaType.Receipt) _
+                    Dim tender = service.WhenDocumentChanged.Where(Function(x) x.SchemaType = POSSchemaType.SalesReceipt) _
                                                             .DistinctUntilChanged(Function(x) x.GetFieldValue(Of String)("Tender"))
 
                     Me._WhenTenderChanged = tender.Subscribe(AddressOf ReceiptTenderChanged)
@@ -82,12 +82,12 @@ Public Class AbilityScaleReceiptWorker
                     tmrShowScaleWindow.Enabled = True
 
                     'Listen for Receipts with new line items then update the quantity field
-                    Dim posEntity As IObservable(Of IPOSEntity) = service.WhenDocumentChanged.Where(Function(x) x.SchemaType = POSSchemaType.Receipt)
+                    Dim whenReceiptChanged As IObservable(Of IPOSEntity) = service.WhenDocumentChanged.Where(Function(x) x.SchemaType = POSSchemaType.SalesReceipt)
                     ' Each scan published on _whenScanHandled is paired with the next receipt
                     ' change notification after it, and UpdateQuantity then fills that line's
                     ' quantity and price. Take(1) subscribes only when the scan fires, so earlier
                     ' notifications never pair with it.
-                    Me._subscription = _whenScanHandled.SelectMany(Function(ScanedInfo) posEntity.Take(1), Function(ScanedInfo, entity) Tuple.Create(ScanedInfo, entity)).Do(AddressOf UpdateQuantity).Subscribe()
+                    Me._subscription = _whenScanHandled.SelectMany(Function(ScanedInfo) whenReceiptChanged.Take(1), Function(ScanedInfo, entity) Tuple.Create(ScanedInfo, entity)).Do(AddressOf UpdateQuantity).Subscribe()
 
                 ElseIf Me.tmrShowScaleWindow IsNot Nothing Then
                     Me.tmrShowScaleWindow.Enabled = False
@@ -149,8 +149,7 @@ Public Class AbilityScaleReceiptWorker
         If CachedReceiptEntity IsNot Nothing Then
             WriteLog("BarcodeScanned.HandleScan() --- ", POSLoggerSeverity.Debug)
             Dim documentItems As IPOSDocumentItems = CType(CachedReceiptEntity, IPOSDocumentItems)
-            Dim ItemInfo As ScannedItemInfo = Nothing
-            ItemInfo = ParseRandomWeightBarcode(QBPOSDocumentType.SalesReceipt, e.Barcode)
+            Dim ItemInfo As ScannedItemInfo = ParseRandomWeightBarcode(QBPOSDocumentType.SalesReceipt, e.Barcode)
 
             ' A barcode that does not parse as a random-weight layout is added as-is for the
             ' normal UPC lookup.
@@ -190,11 +189,7 @@ Public Class AbilityScaleReceiptWorker
 
     Private Sub UpdateQuantity(ByVal data As Tuple(Of ScannedItemInfo, IPOSEntity))
         Try
-            Dim qtySetting As String = "Qty"
-            Dim ExtPrcSetting As String = "ExtPrc"
-            Dim InvcItemPrcSetting As String = "InvcItemPrc"
-            Dim QBPrc1Setting As String = "QBPrc1"
-            UpdateDocumentQuantities(QBPOSDocumentType.SalesReceipt, data, _service, qtySetting, ExtPrcSetting, InvcItemPrcSetting, QBPrc1Setting)
+            UpdateDocumentQuantities(QBPOSDocumentType.SalesReceipt, data, _service, "Qty", "ExtPrc", "InvcItemPrc", "QBPrc1")
         Catch ex As Exception
             ' Exceptions must stay inside this method. UpdateQuantity runs inside the Do of the
             ' scan pipeline, and an escaping error would end that subscription for every later
@@ -275,8 +270,8 @@ Public Class AbilityScaleReceiptWorker
                         'Check for Truck ID
                         Dim startIndex As Integer = InStr(itemDesc, "Truck ID:") + 10
                         Dim endIndex As Integer = InStr(startIndex, itemDesc, "Time In:")
-                        truck.UniqueLookLookUp = Trim(Mid(itemDesc, startIndex, endIndex - startIndex - 1))
-                        If truck.UniqueLookLookUp <> String.Empty Then
+                        truck.UniqueLookUp = Trim(Mid(itemDesc, startIndex, endIndex - startIndex - 1))
+                        If truck.UniqueLookUp <> String.Empty Then
                             'get weights
                             startIndex = InStr(itemDesc, "Weight In:") + Len("Weight In: ")
                             endIndex = InStr(startIndex, itemDesc, "Time Out:")
@@ -288,12 +283,12 @@ Public Class AbilityScaleReceiptWorker
                             endIndex = InStr(startIndex, itemDesc, "Net Weight:")
                             Dim WeightOut As Double = Mid(itemDesc, startIndex, endIndex - startIndex - 1)
 
-                            Dim weight As Double
+                            Dim tareWeight As Double
                             ' The lower of the in and out weights is taken as the empty truck, and
                             ' it is saved as the truck's new tare. Example: in 32000, out 14500
                             ' saves 14500.
-                            If WeightIn <= WeightOut Then weight = WeightIn Else weight = WeightOut
-                            truck = FindTruckTare(truck.UniqueLookLookUp)
+                            If WeightIn <= WeightOut Then tareWeight = WeightIn Else tareWeight = WeightOut
+                            truck = FindTruckTare(truck.UniqueLookUp)
                             ' Only found trucks that allow auto update get a new tare saved.
                             If truck.allowAutoUpdate Then
                                 Dim UpdateCustSid As Boolean = False
@@ -305,7 +300,7 @@ Public Class AbilityScaleReceiptWorker
                                         truck.CustomerListID = CachedReceiptEntity.GetFieldValue(Of Long)("BillToCustSID")
                                         UpdateCustSid = True
                                     End If
-                                    SaveTareToTruck(truck.UID, weight, truck.CustomerListID, UpdateCustSid)
+                                    SaveTareToTruck(truck.UID, tareWeight, truck.CustomerListID, UpdateCustSid)
                                 End If
                             End If
                         End If
@@ -326,11 +321,10 @@ Public Class AbilityScaleReceiptWorker
             Dim posItem As IPOSData
             For Each posItem In LineItemDocument.Items
 
-                Dim Scale As New ScaleFields
-                Scale = ParseScaleFieldsFromItemDescription(posItem.GetFieldString("Desc2"))
+                Dim lineScaleFields As ScaleFields = ParseScaleFieldsFromItemDescription(posItem.GetFieldString("Desc2"))
 
                 ' A line missing either value is prompted for both.
-                If Scale.Destination = String.Empty Or Scale.Origin = String.Empty Then
+                If lineScaleFields.Destination = String.Empty Or lineScaleFields.Origin = String.Empty Then
                     Dim prompts As New List(Of frmPromptDisplay.PopUpPrompt)
                     Dim itemName As String
                     Dim Results As List(Of String)
@@ -349,11 +343,11 @@ Public Class AbilityScaleReceiptWorker
                     ' Results(0) and Results(1) follow the order the prompts were added. A
                     ' cancelled dialog leaves Results Nothing, and the next line is tried.
                     If Results IsNot Nothing Then
-                        Scale.Origin = Results(0)
-                        Scale.Destination = Results(1)
+                        lineScaleFields.Origin = Results(0)
+                        lineScaleFields.Destination = Results(1)
                         ' The origin and destination lines are written ahead of the line's
                         ' original description.
-                        posItem.SetFieldString("Desc2", String.Format("Origin: {1}{0} Destination: {2}{0}{3}", vbNewLine, Scale.Origin, Scale.Destination, Scale.OriginalString))
+                        posItem.SetFieldString("Desc2", String.Format("Origin: {1}{0} Destination: {2}{0}{3}", vbNewLine, lineScaleFields.Origin, lineScaleFields.Destination, lineScaleFields.OriginalString))
                         Return False
                     End If
                 End If
@@ -369,7 +363,7 @@ Public Class AbilityScaleReceiptWorker
 
         Dim IsNew As Boolean = posEntity.IsNew
         Dim IsModified As Boolean = posEntity.IsModified
-        Dim PromptForTare As Boolean = False
+        Dim canWeigh As Boolean = False
 
         _gReceiptWorkerIsRunning = True
 
@@ -408,7 +402,7 @@ Public Class AbilityScaleReceiptWorker
                                 ' Captured here, on the thread raising the notification, so the
                                 ' prompt is marshalled back to it.
                                 Dim MainPOSThreadDispatcher As Dispatcher = System.Windows.Threading.Dispatcher.CurrentDispatcher
-                                Dim ProccessSOConversiontask As New Threading.Thread(Sub()
+                                Dim OriginDestinationThread As New Threading.Thread(Sub()
                                                                                          ' Waits until SoConversionDelay seconds have passed
                                                                                          ' since this worker was created, checking every 300
                                                                                          ' ms whether it was disposed.
@@ -426,45 +420,44 @@ Public Class AbilityScaleReceiptWorker
                                                                                              Exit Sub
                                                                                          Else
                                                                                              WriteLog(" --- QBPOSAddon.EditReceiptState.ReceiptItemCountChanged(Finished waiting for SO conversion)", POSLoggerSeverity.Info)
-                                                                                             PromptForTare = PromptforSOOriginDest(MainPOSThreadDispatcher)
+                                                                                             canWeigh = PromptforSOOriginDest(MainPOSThreadDispatcher)
                                                                                              SODelayThreadExists = False
                                                                                          End If
 
                                                                                      End Sub)
-                                ProccessSOConversiontask.Start()
+                                OriginDestinationThread.Start()
                                 ' Waits for the thread to end, pumping messages so that the prompt
                                 ' it invokes on this thread's dispatcher can run.
-                                While ProccessSOConversiontask.IsAlive
+                                While OriginDestinationThread.IsAlive
                                     Threading.Thread.Sleep(100)
                                     Application.DoEvents()
                                 End While
                             End If
                         Else
                             ' With origin/destination off, the weighing branch is allowed.
-                            PromptForTare = True
+                            canWeigh = True
                         End If
-                        Dim Scale As New ScaleFields
-                        Scale = ParseScaleFieldsFromItemDescription(PosDoc.SelectedItem.GetFieldString("Desc2"))
+                        Dim lineScaleFields As ScaleFields = ParseScaleFieldsFromItemDescription(PosDoc.SelectedItem.GetFieldString("Desc2"))
                         ' The surcharge check comes first, so a surcharge line never reaches the
                         ' truck or weighing branches.
                         If ScaleFieldText.ToLower.Contains(getAppSetting("SurchargeSearchText").ToLower) Then
                             Try
-                                Dim FoundFreightRate As Double = 0
+                                Dim SurchargePercent As Double = 0
                                 If (IsNumeric(PosDoc.SelectedItem.GetFieldString(getAppSetting("SurchargePercentFieldName")))) Then
                                     Try
-                                        FoundFreightRate = PosDoc.SelectedItem.GetFieldString(getAppSetting("SurchargePercentFieldName"))
+                                        SurchargePercent = PosDoc.SelectedItem.GetFieldString(getAppSetting("SurchargePercentFieldName"))
                                     Catch x As Exception
                                     End Try
                                     ' The rate is used as a fraction of the subtotal. Example:
                                     ' 0.05 on a 1234 subtotal gives 61.7, and that unrounded
                                     ' amount is what is stored. The rounded 62 is only used in the
                                     ' comparison.
-                                    Dim TotalItemTaxFreight As Double = Math.Round(FoundFreightRate * posEntity.GetFieldValue(Of Double)("Subtotal"))
+                                    Dim SurchargeLineTotal As Double = Math.Round(SurchargePercent * posEntity.GetFieldValue(Of Double)("Subtotal"))
                                     ' The surcharge price is set only while the line price is
                                     ' still 0, so a price already on the line is kept.
                                     If PosDoc.SelectedItem.GetFieldValue(Of Double)("InvcItemPrc") = 0 _
-                                    AndAlso PosDoc.SelectedItem.GetFieldValue(Of Double)("InvcItemPrc") <> TotalItemTaxFreight Then
-                                        PosDoc.SelectedItem.SetFieldValue(Of Double)("InvcItemPrc", FoundFreightRate * posEntity.GetFieldValue(Of Double)("Subtotal"))
+                                    AndAlso PosDoc.SelectedItem.GetFieldValue(Of Double)("InvcItemPrc") <> SurchargeLineTotal Then
+                                        PosDoc.SelectedItem.SetFieldValue(Of Double)("InvcItemPrc", SurchargePercent * posEntity.GetFieldValue(Of Double)("Subtotal"))
                                     End If
                                 End If
 
@@ -481,19 +474,19 @@ Public Class AbilityScaleReceiptWorker
                         ElseIf posEntity.GetFieldString("Comments") IsNot Nothing AndAlso posEntity.GetFieldString("Comments").Contains("Truck ID: ") Then
                             If ScaleFieldText.Contains(ScaleSearchText) = True Then
                                 'get truck id from header
-                                Dim CommentAckBackup As String
+                                Dim TruckTareComments As String
                                 Dim Commentstring As String = posEntity.GetFieldString("Comments")
                                 Dim Commentstart As Integer = InStr(Commentstring, "/*")
                                 Dim Commentend As Integer = InStr(Commentstring, "*/")
-                                CommentAckBackup = Mid(Commentstring, 1, Commentstart - 1) & Mid(Commentstring, Commentend + 2)
+                                TruckTareComments = Mid(Commentstring, 1, Commentstart - 1) & Mid(Commentstring, Commentend + 2)
 
                                 Commentstart = InStr(Commentstring, "Truck ID: ") + Len("Truck ID: ")
                                 Commentend = InStr(Commentstart, Commentstring, "Time In: ")
-                                Scale.TruckID = Mid(Commentstring, Commentstart, Commentend - Commentstart - 1)
+                                lineScaleFields.TruckID = Mid(Commentstring, Commentstart, Commentend - Commentstart - 1)
 
                                 Commentstart = InStr(Commentstring, "Time In: ") + Len("Time In: ")
                                 Commentend = InStr(Commentstart, Commentstring, "Truck Weight: ")
-                                Scale.TimeIn = Mid(Commentstring, Commentstart, Commentend - Commentstart - 1)
+                                lineScaleFields.TimeIn = Mid(Commentstring, Commentstart, Commentend - Commentstart - 1)
 
                                 Commentstart = InStr(Commentstring, "Truck Weight: ") + Len("Truck Weight: ")
                                 ' "Weight " matches the next "Weight In: " or "Weight Out: "
@@ -510,32 +503,32 @@ Public Class AbilityScaleReceiptWorker
                                     If Commentstart <> 0 Then
                                         Commentstart = Commentstart + Len("Weight Out: ")
                                         Commentend = InStr(Commentstart, Commentstring, "*/")
-                                        Scale.WeightOut = Mid(Commentstring, Commentstart, Commentend - Commentstart - 1)
+                                        lineScaleFields.WeightOut = Mid(Commentstring, Commentstart, Commentend - Commentstart - 1)
                                     End If
                                 Else
                                     Commentstart = Commentstart + Len("Weight In: ")
                                     Commentend = InStr(Commentstart, Commentstring, "*/")
-                                    Scale.WeightIn = Mid(Commentstring, Commentstart, Commentend - Commentstart - 1)
+                                    lineScaleFields.WeightIn = Mid(Commentstring, Commentstart, Commentend - Commentstart - 1)
                                 End If
-                                If (CDbl(Scale.WeightIn) <> 0) Then
-                                    Scale.WeightOut = TruckWeight
-                                ElseIf (CDbl(Scale.WeightOut) <> 0) Then
-                                    Scale.WeightIn = TruckWeight
+                                If (CDbl(lineScaleFields.WeightIn) <> 0) Then
+                                    lineScaleFields.WeightOut = TruckWeight
+                                ElseIf (CDbl(lineScaleFields.WeightOut) <> 0) Then
+                                    lineScaleFields.WeightIn = TruckWeight
                                 End If
                                 ' Time out is stamped when the line is filled.
-                                Scale.TimeOut = DateAndTime.Now.ToShortDateString & " " & DateAndTime.Now.ToShortTimeString
+                                lineScaleFields.TimeOut = DateAndTime.Now.ToShortDateString & " " & DateAndTime.Now.ToShortTimeString
 
                                 Dim ItemUoM As String = GetItemUoM(_service, PosDoc.SelectedItem.GetFieldValue(Of Long)("ItemSID"))
 
                                 'Log new truck line item info
                                 LogTruckScaleLineItem(posEntity.GetFieldValue(Of Long)("DocSID"), posEntity.GetFieldValue(Of Integer)("InvcNum"),
-                                                      DateAndTime.Now.ToString, Desc1, Scale.TruckID, CDbl(Scale.WeightIn), Scale.TimeIn, TruckWeight, Scale.TimeOut)
-                                PosDoc.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(Scale, ItemUoM, True, True))
+                                                      DateAndTime.Now.ToString, Desc1, lineScaleFields.TruckID, CDbl(lineScaleFields.WeightIn), lineScaleFields.TimeIn, TruckWeight, lineScaleFields.TimeOut)
+                                PosDoc.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, ItemUoM, True, True))
 
-                                PosDoc.SelectedItem.SetFieldValue(Of Double)("Qty", CType(Scale.Item(ItemUoM), Double))
-                                posEntity.SetFieldString("Comments", CommentAckBackup)
+                                PosDoc.SelectedItem.SetFieldValue(Of Double)("Qty", CType(lineScaleFields.ConvertedQty(ItemUoM), Double))
+                                posEntity.SetFieldString("Comments", TruckTareComments)
                             End If
-                        ElseIf ScaleFieldText.Contains(ScaleSearchText) And PromptForTare Then
+                        ElseIf ScaleFieldText.Contains(ScaleSearchText) And canWeigh Then
                             'Track if the unit of measure is the same of the one set in the API setings
                             If Units.Equals(ScaleUoMValue) _
                                              OrElse ScaleUoMValue.Equals("all") _
@@ -660,27 +653,27 @@ Public Class AbilityScaleReceiptWorker
                                                     Dim NetDiscountedPrice As Decimal = priceFromQuantity(_service, Weight, PosDoc.SelectedItem.GetFieldValue(Of Long)("ItemSID").ToString())
                                                     PosDoc.SelectedItem.SetFieldValue(Of Double)("InvcItemPrc", NetDiscountedPrice)
                                                 End If
-                                                Scale.TimeIn = DateAndTime.Now.ToShortDateString & " " & DateAndTime.Now.ToShortTimeString        'set the time in to now.
+                                                lineScaleFields.TimeIn = DateAndTime.Now.ToShortDateString & " " & DateAndTime.Now.ToShortTimeString        'set the time in to now.
                                                 ' The description records gross as WeightIn and the
                                                 ' tare used as WeightOut.
-                                                Scale.WeightIn = CStr(GrossWeight)
+                                                lineScaleFields.WeightIn = CStr(GrossWeight)
                                                 If PromptedForTare Then
-                                                    Scale.WeightOut = gPromptedTareValue.TareValue.ToString()
+                                                    lineScaleFields.WeightOut = gPromptedTareValue.TareValue.ToString()
                                                 Else
-                                                    Scale.WeightOut = getAppSetting("GlobalTare")
+                                                    lineScaleFields.WeightOut = getAppSetting("GlobalTare")
                                                 End If
-                                                Scale.OriginalString = PosDoc.SelectedItem.GetFieldString("Desc2")
+                                                lineScaleFields.OriginalString = PosDoc.SelectedItem.GetFieldString("Desc2")
                                                 If getAppSetting("RecordTareInDesc") Then
                                                     If getAppSetting("AllowScrapFunctions") Then
-                                                        PosDoc.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(Scale, UoM, True, True))
+                                                        PosDoc.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, UoM, True, True))
                                                         'Log weight 
                                                         LogTruckScaleLineItem(posEntity.GetFieldValue(Of Long)("DocSID"), posEntity.GetFieldValue(Of Integer)("InvcNum"),
-                                                              DateAndTime.Now.ToString, Desc1, gPromptedTareValue.UniqueLookLookUp, CDbl(Weight), Scale.TimeIn, gPromptedTareValue.TareValue, Scale.TimeOut)
+                                                              DateAndTime.Now.ToString, Desc1, gPromptedTareValue.UniqueLookUp, CDbl(Weight), lineScaleFields.TimeIn, gPromptedTareValue.TareValue, lineScaleFields.TimeOut)
                                                     Else
-                                                        PosDoc.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(Scale, UoM, True, False))
+                                                        PosDoc.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, UoM, True, False))
                                                     End If
                                                 Else
-                                                    PosDoc.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(Scale, UoM, False, False))
+                                                    PosDoc.SelectedItem.SetFieldString("Desc2", FormatTruckScaleLineItemDesc(lineScaleFields, UoM, False, False))
                                                 End If
                                                 ItemAltered = True
                                             ElseIf posEntity Is Nothing Or _service Is Nothing Then

@@ -22,8 +22,8 @@ Namespace AbilityScaleQBPOSAddon
         ''' </summary>
         Dim ButtonIsEnabled As Boolean = CBool(getAppSetting("AllowScrapFunctions"))
 
-        '26.b003 this button replaced a similar button that was scan based. this new button now works like
-        '        a stock thingy, you pick a customer and then pick the type of material
+        'This button replaced a similar button that was scan based. this new button now works like
+        'a stock thingy, you pick a customer and then pick the type of material
         Protected Sub New()
 
         End Sub
@@ -33,7 +33,7 @@ Namespace AbilityScaleQBPOSAddon
                 If CBool(getAppSetting("AllowScrapFunctions")) Then
                     ' The receipt's bill-to customer, which is used below to look up that
                     ' customer's bulk items.
-                    Dim customeID As Long = CachedReceiptEntity.GetFieldValue(Of Long)("BillToCustSID") 'ide 161
+                    Dim customerID As Long = CachedReceiptEntity.GetFieldValue(Of Long)("BillToCustSID")
 
                     Dim myTares As frmStoredTares
                     ' With AllowManualTares the tare form opens in "SelectAdd" mode; otherwise it
@@ -49,7 +49,7 @@ Namespace AbilityScaleQBPOSAddon
 
                     ' The scale is read after the tare form closes, whether or not a tare was
                     ' picked. The timeout comes from StableWeightTimeout.
-                    Dim withTare As Decimal = ReadSharedScaleWeight(True, getAppSetting("StableWeightTimeout"))
+                    Dim stableWeight As Decimal = ReadSharedScaleWeight(True, getAppSetting("StableWeightTimeout"))
 
                     ' UID 0 means no tare was chosen. The comments are left untouched, but the
                     ' bulk items below are still added.
@@ -65,32 +65,31 @@ Namespace AbilityScaleQBPOSAddon
                             existingComments = Mid(existingComments, 1, (Start - 1)) & Mid(existingComments, (Ending + 2))
                         End If
 
-                        '08.23 - option to set truck value
+                        'option to set truck value
                         If getAppSetting("TruckScaleMode") <> "Mixed" Then
                             _gTruckScaleMode = getAppSetting("TruckScaleMode")
                         End If
 
-                        '11152017 - New truck format for weigh ins / outs
+                        'New truck format for weigh ins / outs
                         If _gTruckScaleMode = "Selling" Then
                             CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: {3}{0}Weight Out: {4}{0}*/{5}", vbCrLf,
-                                gPromptedTareValue.UniqueLookLookUp, TimeStamp, gPromptedTareValue.TareValue, withTare, existingComments))
+                                gPromptedTareValue.UniqueLookUp, TimeStamp, gPromptedTareValue.TareValue, stableWeight, existingComments))
                         ElseIf _gTruckScaleMode = "ReceivingNoTare" Then
                             CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: 0{0}Weight In: {3}{0}*/{4}", vbCrLf,
-                                gPromptedTareValue.UniqueLookLookUp, TimeStamp, withTare, existingComments))
+                                gPromptedTareValue.UniqueLookUp, TimeStamp, stableWeight, existingComments))
                         Else
                             CachedReceiptEntity.SetFieldString("Comments", String.Format("/*{0}Truck ID: {1}{0}Time In: {2}{0}Truck Weight: {3}{0}Weight In: {4}{0}*/{5}", vbCrLf,
-                                gPromptedTareValue.UniqueLookLookUp, TimeStamp, gPromptedTareValue.TareValue, withTare, existingComments))
+                                gPromptedTareValue.UniqueLookUp, TimeStamp, gPromptedTareValue.TareValue, stableWeight, existingComments))
                         End If
 
 
                     End If
 
-                    '26.b002
-                    Dim gListString As String = GetCustomerBulkItemItemList(customeID, _service)
+                    Dim itemList As String = GetCustomerBulkItemItemList(customerID, _service)
                     Dim myReceiptItems As Host.IPOSDocumentItems = CachedReceiptEntity
                     ' The list is comma-separated and non-numeric entries are skipped. For
                     ' example, "101,,abc,205" adds items 101 and 205.
-                    For Each itemnumber As String In gListString.Split(",")
+                    For Each itemnumber As String In itemList.Split(",")
                         If IsNumeric(itemnumber) Then
                             myReceiptItems.AddItem(itemnumber)
                             ' Each added item waits until _gReceiptWorkerIsRunning is False before

@@ -171,7 +171,7 @@ Namespace AbilityScaleQBPOSAddon
         End Sub
 
         Public Sub Execute(parameter As Object) Implements IAccessPoint.Execute
-            Dim bHnd As IntPtr
+            Dim blackoutID As IntPtr
 
             Try
                 POShandle = GetForegroundWindow() ' this has to be located before any forms are poped up on top of the duckhead
@@ -189,13 +189,13 @@ Namespace AbilityScaleQBPOSAddon
 
                         ' The blackout covers the POS window for as long as the modal setup form
                         ' is open. It is removed after the dialog closes, or in the Catch block.
-                        bHnd = Display.Blackout.POSShow(POShandle, 4, 0, "GarvoMex", "Set up Screen")
+                        blackoutID = Display.Blackout.POSShow(POShandle, 4, 0, "GarvoMex", "Set up Screen")
                         'last but not least, load the setup form. after it is fully loaded dispose of the background progress window
                         SetupInterview = New frmSetupInterview
                         Display.CenterByHWND(POShandle, SetupInterview, False, 0)
                         SetupInterview.ShowDialog()
                         'this is the proper place to put a blackout screen
-                        Display.Blackout.Dispose(bHnd, POShandle)
+                        Display.Blackout.Dispose(blackoutID, POShandle)
                     End If
                 Else
                     _service.ShowMessage("License could not be validated, Please contact Fabrikam Systems")
@@ -203,7 +203,7 @@ Namespace AbilityScaleQBPOSAddon
 
             Catch ex As Exception
                 WriteErrorLog(Now.ToString & " --- QBPOSAddon.ScaleSettingsButton.Execute() --- " & ex.Message)
-                Display.Blackout.Dispose(bHnd, POShandle)
+                Display.Blackout.Dispose(blackoutID, POShandle)
             End Try
 
         End Sub
