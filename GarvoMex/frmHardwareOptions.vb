@@ -103,8 +103,8 @@ Public Class frmHardwareOptions
 
             'cbSerialPort
             If cbSerialPort.SelectedItem Is Nothing Then
-                ' With no port selectable, COM1 is stored.
-                setAppSetting("SerialPort", "COM1")
+                ' With no port selectable, the default port (COM1) is stored.
+                setAppSetting("SerialPort", HW_SerialPort)
             Else
                 setAppSetting("SerialPort", cbSerialPort.SelectedItem)
             End If
